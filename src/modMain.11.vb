@@ -1,0 +1,212 @@
+Imports ConversionStorage.DataController
+Imports ConversionStorage.Domain
+Imports System.Data.SqlClient
+Imports ConversionStorage
+
+Partial Module modMain
+
+    'MARRIAGE VARIABLES
+
+    '==================================================================================='
+    ' Start of Marriage Conversion Functions ' 
+    '==================================================================================='
+    Public Sub processWitnessData(dataReader As Object, sqlDestConnection As SqlConnection, iDocID As Integer, docNumToLog As String, logTemplate As ConversionLog, logsList As List(Of ConversionLog), licenseId As Integer?, dataMode As String)
+
+        ' Any exception skips the remaining witness work for this license and is logged rather
+        ' than rethrown, so the conversion carries on with the next record.
+        Try
+
+            Dim witnessCollection As New List(Of Domain.MarriageWitness)
+
+            Dim witness1 As Domain.MarriageWitness
+            ' Each validator logs field problems to logsList as it goes. Validate returns Nothing
+            ' when the person is not kept, and such a person is neither stored nor updated.
+            Dim v1 As New MarriageWitnessesValidator
+            v1.setLicenseID(licenseId)
+            v1.setWitnessType(MarriageWitnessesValidator.Type.Witness)
+            v1.setFullName(GetDataField(dataReader, marriageWitness1NameField), logsList, logTemplate)
+            v1.setStreet(GetDataField(dataReader, marriageWitness1AddressField), logsList, logTemplate)
+            v1.setCity(GetDataField(dataReader, marriageWitness1CityField), logsList, logTemplate)
+            v1.setState(sqlDestConnection, GetDataField(dataReader, marriageWitness1StateField), logsList, logTemplate)
+            v1.setZip(GetDataField(dataReader, marriageWitness1ZipField), logsList, logTemplate)
+            witness1 = New Domain.MarriageWitness
+            witness1 = v1.Validate()
+            If Not IsNothing(witness1) Then
+                witnessCollection.Add(witness1)
+            End If
+
+            Dim witness2 As Domain.MarriageWitness
+            Dim v2 As New MarriageWitnessesValidator
+            v2.setLicenseID(licenseId)
+            v2.setWitnessType(MarriageWitnessesValidator.Type.Witness)
+            v2.setFullName(GetDataField(dataReader, marriageWitness2NameField), logsList, logTemplate)
+            v2.setStreet(GetDataField(dataReader, marriageWitness2AddressField), logsList, logTemplate)
+            v2.setCity(GetDataField(dataReader, marriageWitness2CityField), logsList, logTemplate)
+            v2.setState(sqlDestConnection, GetDataField(dataReader, marriageWitness2StateField), logsList, logTemplate)
+            v2.setZip(GetDataField(dataReader, marriageWitness2ZipField), logsList, logTemplate)
+            witness2 = New Domain.MarriageWitness
+            witness2 = v2.Validate()
+            If Not IsNothing(witness2) Then
+                witnessCollection.Add(witness2)
+            End If
+
+            Dim officient As Domain.MarriageWitness
+            Dim v3 As New MarriageWitnessesValidator
+            v3.setLicenseID(licenseId)
+            v3.setWitnessType(MarriageWitnessesValidator.Type.Officient)
+            v3.setFullName(GetDataField(dataReader, marriageOfficientNameField), logsList, logTemplate)
+            v3.setStreet(GetDataField(dataReader, marriageOfficientAddressField), logsList, logTemplate)
+            v3.setCity(GetDataField(dataReader, marriageOfficientCityField), logsList, logTemplate)
+            v3.setState(sqlDestConnection, GetDataField(dataReader, marriageOfficientStateField), logsList, logTemplate)
+            v3.setZip(GetDataField(dataReader, marriageOfficientZipField), logsList, logTemplate)
+            ' Only the officiant has a title. Both witnesses are built without one.
+            v3.setTitle(GetDataField(dataReader, marriageOfficientTitleField), logsList, logTemplate)
+            officient = New Domain.MarriageWitness
+            officient = v3.Validate()
+            If Not IsNothing(officient) Then
+                witnessCollection.Add(officient)
+            End If
+
+            ' If all three validators return Nothing, no call is made to the store.
+            If witnessCollection.Any Then
+
+                ' The comparison is exact. Any other mode value inserts the whole collection as
+                ' new rows.
+                If dataMode = "Update Records" Then
+
+                    If Not IsNothing(witness1) Then
+                        ' The lookup key is license, name and type. Both witnesses share the
+                        ' Witness type, so only their names tell them apart.
+                        Dim existing_witness As Domain.MarriageWitness = DataController.MarriageWitness.GetMarriageWitness(licenseId, witness1.Name, witness1.Type)
+                        existing_witness = UpdateExistingMarriageWitnessFields(existing_witness, witness1)
+                        DataController.MarriageWitness.UpdateMarriageWitness(existing_witness)
+
+                    End If
+
+
+                    If Not IsNothing(witness2) Then
+                        Dim existing_witness As Domain.MarriageWitness = DataController.MarriageWitness.GetMarriageWitness(licenseId, witness2.Name, witness2.Type)
+                        existing_witness = UpdateExistingMarriageWitnessFields(existing_witness, witness2)
+                        DataController.MarriageWitness.UpdateMarriageWitness(existing_witness)
+                    End If
+
+                    If Not IsNothing(officient) Then
+                        Dim existing_witness As Domain.MarriageWitness = DataController.MarriageWitness.GetMarriageWitness(licenseId, officient.Name, officient.Type)
+                        existing_witness = UpdateExistingMarriageWitnessFields(existing_witness, officient)
+                        DataController.MarriageWitness.UpdateMarriageWitness(existing_witness)
+                    End If
+
+                Else
+
+                    ' All kept people for this license go to the store in one call.
+                    DataController.MarriageWitness.StoreMarriageWitnesses(witnessCollection)
+
+                End If
+
+            End If
+
+
+        Catch ex As Exception
+
+            ' The log entry uses the Parties section, not Marriage, so it groups with party
+            ' errors.
+            Dim logEntry As ConversionLog = New Domain.ConversionLog With {.DocID = iDocID, .DocNumber = docNumToLog, .OriginalValue = String.Empty, .NewValue = String.Empty, .Exception = ex.Message, .InnerException = String.Empty, .Comment = "Exception occurred writing marriage witness data", .ConversionSection = ConversionSections.Parties.ToString(), .Type = EventType.Exception.ToString()}
+            logsList.Add(logEntry)
+
+        End Try
+
+    End Sub
+
+    Public Sub ProcessMarriagePartiesFromDBTable(dataReader As Object, sqlDestConnection As SqlConnection, iDocID As Integer, docNumToLog As String, logs As List(Of ConversionLog), licenseId As Integer?)
+
+        Try
+
+            Dim strSQL_Parties As String
+            Dim myParties As New Odbc.OdbcCommand
+            Dim dtParties As New DataTable
+            Dim readerParties As Odbc.OdbcDataReader
+            Dim adapterParties As New Odbc.OdbcDataAdapter
+            ' This context goes with the license number messages only. Exceptions further down log
+            ' their own entry.
+            Dim contextLog As New ConversionLog With {.ConversionSection = ConversionSections.Marriage.ToString}
+            ' The license number is read as an integer but kept as text, because it is cleaned and
+            ' then bound as the query parameter.
+            Dim strLicenseNumber As String = GetDataFieldAsInteger(dataReader, marriageLicenseNumberField, logs, contextLog)
+
+            strLicenseNumber = cleanText(strLicenseNumber, logs, contextLog)
+
+            ' ODBC binds parameters by position to "?". The name is ignored, and this single
+            ' parameter is reused by the groom query.
+            myParties.Parameters.AddWithValue("LicenseNumber", strLicenseNumber)
+
+            ' Only the license value is parameterized. The table and column names come from the
+            ' configured variables, and the bride and groom tables must use the same license
+            ' column name as the source record.
+            strSQL_Parties = "SELECT * FROM " & marriageBrideTable & " WHERE " & marriageLicenseNumberField & " = ?"
+            myParties.CommandText = strSQL_Parties
+            adapterParties.SelectCommand = myParties
+            ' The table is filled only to count rows for the counter passed below. The rows
+            ' themselves are read again through the reader.
+            adapterParties.Fill(dtParties)
+
+            'total rec count
+            Dim iRecCntr As Integer = dtParties.Rows.Count
+            Dim iCounter As Integer = 0
+
+            Dim brideId As Integer
+            'get bride info
+            readerParties = myParties.ExecuteReader
+            While readerParties.Read
+                iCounter = iCounter + 1
+
+                'get the names associated to this license id
+                brideId = ProcessMarriageParties(readerParties, sqlDestConnection, iCounter, iRecCntr, logs, licenseId, MarriagePartiesValidator.Type.Bride)
+                ' Parents are written after the party because they are linked through the id that
+                ' ProcessMarriageParties returns.
+                ProcessMarriagePartiesParents(readerParties, sqlDestConnection, iCounter, iRecCntr, logs, brideId)
+            End While
+            ' The reader is closed before the same command runs a second query on the connection.
+            readerParties.Close()
+
+            'get groom info
+            strSQL_Parties = "SELECT * FROM " & marriageGroomTable & " WHERE " & marriageLicenseNumberField & " = ?"
+            myParties.CommandText = strSQL_Parties
+            adapterParties.SelectCommand = myParties
+            ' Without Clear, Fill appends rows, so one bride and one groom would count as 2
+            ' grooms.
+            dtParties.Clear()
+            adapterParties.Fill(dtParties)
+
+            'total rec count
+            iRecCntr = dtParties.Rows.Count
+            iCounter = 0
+
+            Dim groomId As Integer
+            readerParties = myParties.ExecuteReader
+            While readerParties.Read
+                iCounter = iCounter + 1
+
+                'get the names associated to this license id
+                groomId = ProcessMarriageParties(readerParties, sqlDestConnection, iCounter, iRecCntr, logs, licenseId, MarriagePartiesValidator.Type.Groom)
+                ProcessMarriagePartiesParents(readerParties, sqlDestConnection, iCounter, iRecCntr, logs, groomId)
+            End While
+            readerParties.Close()
+            myParties.Dispose()
+
+        Catch ex As Exception
+            Dim logEntry As ConversionLog = New Domain.ConversionLog With {.DocID = iDocID, .DocNumber = docNumToLog, .OriginalValue = String.Empty, .NewValue = String.Empty, .Exception = ex.Message, .InnerException = String.Empty, .Comment = "Exception occurred writing marraige party record", .ConversionSection = ConversionSections.Parties.ToString, .Type = EventType.Exception.ToString}
+            logs.Add(logEntry)
+        End Try
+
+        ' Logs are flushed even after an exception. They are cleared afterwards so the next
+        ' license does not store them again.
+        If logs.Any Then
+
+            ConversionLogProvider.StoreConversionLogs(logs)
+            logs.Clear()
+
+        End If
+
+    End Sub
+
+End Module
