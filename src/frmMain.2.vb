@@ -181,7 +181,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnLog_Click(sender As Object, e As EventArgs)
+    Private Sub btnLog_Click(sender As Object, e As EventArgs) Handles btnLog.Click
         If dlgFolder.ShowDialog() = DialogResult.OK Then
             txtLogFolder.Text = dlgFolder.SelectedPath
         End If
@@ -191,7 +191,7 @@ Partial Public Class frmMain
     ''' Settings must be loaded first, because the list loads below read txtDestSql and
     ''' txtDestDatabase from the boxes that LoadSettings fills.
     ''' </summary>
-    Private Sub frmMain_Load(sender As Object, e As EventArgs)
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         LoadSettings()
 

@@ -43,6 +43,8 @@ Partial Public Class frmMain
         destinationSqlConnection.Open()
 
         CreateConnectionString(destinationServerName, destinationDatabaseUser)
+        mWarning = False
+        ConversionLogProvider.WarningCount = 0
 
         'fix path if necessary
         If Not sSourceFiles.EndsWith("\") Then sSourceFiles &= "\"
@@ -281,6 +283,8 @@ Partial Public Class frmMain
         ' stream is needed.
         mLogFileStreamWriter.Flush()
         mLogFileStreamWriter.Close()
+
+        mWarning = CheckBoxCancel.Checked OrElse ConversionLogProvider.WarningCount > 0
 
         Dim thumbStatus As Status = New Status(0)
         thumbStatus.UpdateMessage("Conversion complete!", True)

@@ -11,7 +11,16 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
 #Region "Global variables"
-
+    ''' <summary>
+    ''' The run's ConversionLog.txt, opened by Convert and closed when it ends.
+    ''' </summary>
+    Public mLogFileFileStream As System.IO.FileStream
+    Public mLogFileStreamWriter As System.IO.StreamWriter
+    ''' <summary>
+    ''' Set by Convert when the run was canceled or logged a problem.
+    ''' </summary>
+    Public mWarning As Boolean
+    Public SharedConnection As SqlConnection
 #End Region
 
 #Region "Subs and Functions for Oracle"
@@ -38,19 +47,19 @@ Partial Public Class frmMain
 #Region "Common Subs and Functions"
 
 
-    Private Sub txtDestDatabase_Leave(sender As Object, e As EventArgs)
+    Private Sub txtDestDatabase_Leave(sender As Object, e As EventArgs) Handles txtDestDatabase.Leave
         Try
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Sub btnImageBrowse_Click(sender As Object, e As EventArgs)
+    Private Sub btnImageBrowse_Click(sender As Object, e As EventArgs) Handles btnImageBrowse.Click
         If dlgFolder.ShowDialog = DialogResult.OK Then
             txtSrcImages.Text = dlgFolder.SelectedPath
         End If
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles radCopySkip.CheckedChanged
 
     End Sub
 
@@ -207,15 +216,15 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExitToolStripMenuItem.Click
         Me.Close()
     End Sub
 
-    Private Sub SaveServerSettingsToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub SaveServerSettingsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveServerSettingsToolStripMenuItem.Click
         SaveSettings()
     End Sub
 
-    Private Sub CheckSourceToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub CheckSourceToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CheckSourceToolStripMenuItem.Click
         Dim sConnection As String
         Dim sServer As String = txtSrcServer.Text
         Dim sDatabase As String = txtSrcData.Text
@@ -245,7 +254,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub CheckDestinationToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub CheckDestinationToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CheckDestinationToolStripMenuItem.Click
         Dim sConnection As String
         Dim sServer As String = txtDestSql.Text
         Dim sDatabase As String = txtDestDatabase.Text
@@ -270,7 +279,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub ReportsToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ReportsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReportsToolStripMenuItem.Click
         CreateConversionReport()
     End Sub
 
@@ -280,7 +289,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub ViewConversionLogToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ViewConversionLogToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ViewConversionLogToolStripMenuItem.Click
         ' Using disposes the log form once the dialog closes.
         Using ofrm As New Conversions.frmLog
             ofrm.ServerName = txtDestSql.Text
@@ -290,12 +299,12 @@ Partial Public Class frmMain
         End Using
     End Sub
 
-    Private Sub txtDate_Leave(sender As Object, e As EventArgs)
+    Private Sub txtDate_Leave(sender As Object, e As EventArgs) Handles txtDate.Leave
         ' The date is reformatted only when focus leaves the box, not while typing.
         txtDate.Text = AutoFormatDate(txtDate.Text)
     End Sub
 
-    Private Sub txtDate_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtDate_TextChanged(sender As Object, e As EventArgs) Handles txtDate.TextChanged
 
 
     End Sub
@@ -303,7 +312,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Unlike the other log menu item, this one also hands the form SharedConnection.
     ''' </summary>
-    Private Sub ViewConversionLogToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+    Private Sub ViewConversionLogToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ViewConversionLogToolStripMenuItem1.Click
         Dim ofrm As New Conversions.frmLog
         ofrm.ServerName = txtDestSql.Text
         ofrm.DatabaseName = txtDestDatabase.Text
@@ -315,7 +324,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Same check as CheckSourceToolStripMenuItem_Click, wired to a second menu item.
     ''' </summary>
-    Private Sub CheckSourceToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+    Private Sub CheckSourceToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles CheckSourceToolStripMenuItem1.Click
         Dim sConnection As String
         Dim sServer As String = txtSrcServer.Text
         Dim sDatabase As String = txtSrcData.Text
@@ -342,7 +351,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Same check as CheckDestinationToolStripMenuItem_Click, wired to a second menu item.
     ''' </summary>
-    Private Sub CheckDestinationToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+    Private Sub CheckDestinationToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles CheckDestinationToolStripMenuItem1.Click
         Dim sConnection As String
         Dim sServer As String = txtDestSql.Text
         Dim sDatabase As String = txtDestDatabase.Text
@@ -365,22 +374,22 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub SaveServerSettingsToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+    Private Sub SaveServerSettingsToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles SaveServerSettingsToolStripMenuItem1.Click
         SaveSettings()
     End Sub
 
     ''' <summary>
     ''' The balancing report item runs the conversion report, the same as the Reports item.
     ''' </summary>
-    Private Sub BalancingReportToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub BalancingReportToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles BalancingReportToolStripMenuItem.Click
         CreateConversionReport()
     End Sub
 
-    Private Sub ExitToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+    Private Sub ExitToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ExitToolStripMenuItem1.Click
         Me.Close()
     End Sub
 
-    Private Sub btnFile_Click(sender As Object, e As EventArgs)
+    Private Sub btnFile_Click(sender As Object, e As EventArgs) Handles btnFile.Click
         If dlgFile.ShowDialog = DialogResult.OK Then
             ' SafeFileName keeps only the name and extension, so the folder picked in the dialog
             ' is not stored.
@@ -394,26 +403,26 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnDestImage_Click(sender As Object, e As EventArgs)
+    Private Sub btnDestImage_Click(sender As Object, e As EventArgs) Handles btnDestImage.Click
         If dlgFolder.ShowDialog = DialogResult.OK Then
             txtDestImages.Text = dlgFolder.SelectedPath
         End If
     End Sub
 
-    Private Sub DocCountReportToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub DocCountReportToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DocCountReportToolStripMenuItem.Click
         CreateDocCountReport()
     End Sub
 
 
-    Private Sub MarriageLicenseReportToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub MarriageLicenseReportToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles MarriageLicenseReportToolStripMenuItem.Click
         CreateMarriageLicenseReport()
     End Sub
 
-    Private Sub TitlesReportToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub TitlesReportToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TitlesReportToolStripMenuItem.Click
         CreateTitlesReport()
     End Sub
 
-    Private Sub miDocsWithoutImages_Click(sender As Object, e As EventArgs)
+    Private Sub miDocsWithoutImages_Click(sender As Object, e As EventArgs) Handles miDocsWithoutImages.Click
         FindDocsWithoutImages()
     End Sub
 
@@ -421,15 +430,15 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub TabPage2_Click(sender As Object, e As EventArgs)
+    Private Sub TabPage2_Click(sender As Object, e As EventArgs) Handles TabPage2.Click
 
     End Sub
 
-    Private Sub Label8_Click(sender As Object, e As EventArgs)
+    Private Sub Label8_Click(sender As Object, e As EventArgs) Handles Label8.Click
 
     End Sub
 
-    Private Sub chkSearch_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkSearch_CheckedChanged(sender As Object, e As EventArgs) Handles chkSearch.CheckedChanged
 
     End Sub
 

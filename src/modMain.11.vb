@@ -209,4 +209,91 @@ Partial Module modMain
 
     End Sub
 
+    ''' <summary>
+    ''' Stores the marriage party at the bride or groom table reader's current row, read through the
+    ''' marriageParty… fields, and returns its new ID. Errors go to the caller.
+    ''' </summary>
+    Public Function ProcessMarriageParties(dataReader As Object, sqlDestConnection As SqlConnection, iCounter As Integer, iRecCntr As Integer, logs As List(Of ConversionLog), licenseId As Integer?, partyType As MarriagePartiesValidator.Type) As Integer
+        Dim logTemplate As New ConversionLog With {.ConversionSection = ConversionSections.Marriage.ToString}
+        Dim partyStatus As New Status(iRecCntr)
+
+        partyStatus.UpdateMessage("Converting marriage " & partyType.ToString & " " & iCounter & " of " & iRecCntr, True)
+        DataController.MarriageParty.StoreMarriageParty(ValidateMarriagePartyOne(dataReader, sqlDestConnection, licenseId, partyType, logs, logTemplate))
+
+        Return GetNewRecordID(sqlDestConnection, "MarriageParties")
+    End Function
+
+    ''' <summary>
+    ''' Stores the father and then the mother of the party partyId from the same reader row.
+    ''' </summary>
+    Public Sub ProcessMarriagePartiesParents(dataReader As Object, sqlDestConnection As SqlConnection, iCounter As Integer, iRecCntr As Integer, logs As List(Of ConversionLog), partyId As Integer)
+        Dim logTemplate As New ConversionLog With {.ConversionSection = ConversionSections.Marriage.ToString}
+
+        DataController.MarriagePartyParent.StoreMarriagePartyParents(New List(Of MarriagePartyParent) From {
+            ValidateMarriagePartyOneParent(dataReader, sqlDestConnection, partyId, MarriagePartyParentsValidator.Type.Father, logs, logTemplate),
+            ValidateMarriagePartyOneParent(dataReader, sqlDestConnection, partyId, MarriagePartyParentsValidator.Type.Mother, logs, logTemplate)})
+    End Sub
+
+    ''' <summary>
+    ''' Builds a party from the marriageParty… fields: the same setters as processGroomPartyTwoData
+    ''' uses with the marriageParty2… fields.
+    ''' </summary>
+    Private Function ValidateMarriagePartyOne(dataReader As Object, sqlDestConnection As SqlConnection, licenseId As Integer?, partyType As MarriagePartiesValidator.Type, logsList As List(Of ConversionLog), logTemplate As ConversionLog) As MarriageParty
+        Dim validMarriagePartyData As New MarriagePartiesValidator()
+
+        validMarriagePartyData.setLicenseID(licenseId)
+        validMarriagePartyData.setType(partyType)
+        validMarriagePartyData.setFirstName(GetDataField(dataReader, marriagePartyFirstNameField), logsList, logTemplate)
+        validMarriagePartyData.setMiddleName(GetDataField(dataReader, marriagePartyMiddleNameField), logsList, logTemplate)
+        validMarriagePartyData.setLastName(GetDataField(dataReader, marriagePartyLastNameField), logsList, logTemplate)
+        validMarriagePartyData.setSuffix(GetDataField(dataReader, marriagePartySuffixNameField), logsList, logTemplate)
+        validMarriagePartyData.setAltFirstName(GetDataField(dataReader, marriagePartyAltFirstNameField), logsList, logTemplate)
+        validMarriagePartyData.setAltMiddleName(GetDataField(dataReader, marriagePartyAltMiddleNameField), logsList, logTemplate)
+        validMarriagePartyData.setAltLastName(GetDataField(dataReader, marriagePartyAltLastNameField), logsList, logTemplate)
+        validMarriagePartyData.setSSN(GetDataField(dataReader, marriagePartySSNField), logsList, logTemplate)
+        validMarriagePartyData.setBirthName(GetDataField(dataReader, marriagePartyBirthNameField), logsList, logTemplate)
+        validMarriagePartyData.setMaidenName(GetDataField(dataReader, marriagePartyMaidenNameField), logsList, logTemplate)
+        validMarriagePartyData.setBirthplace(GetDataField(dataReader, marriagePartyBirthplaceField), logsList, logTemplate)
+        validMarriagePartyData.setStreet(GetDataField(dataReader, marriagePartyStreetField), logsList, logTemplate)
+        validMarriagePartyData.setCity(GetDataField(dataReader, marriagePartyCityField), logsList, logTemplate)
+        validMarriagePartyData.setZip(GetDataField(dataReader, marriagePartyZipField), logsList, logTemplate)
+        validMarriagePartyData.setResidenceCounty(GetDataField(dataReader, marriagePartyResidenceCountyField), logsList, logTemplate)
+        validMarriagePartyData.setPrevMarriageLocation(GetDataField(dataReader, marriagePartyPrevMarriageLocationField), logsList, logTemplate)
+        validMarriagePartyData.setApproximateEndDate(GetDataField(dataReader, marriagePartyApproximateEndDateField), logsList, logTemplate)
+        validMarriagePartyData.setFelonyLocation(GetDataField(dataReader, marriagePartyFelonyLocationField), logsList, logTemplate)
+        validMarriagePartyData.setCourtType(GetDataField(dataReader, marriagePartyCourtTypeField), logsList, logTemplate)
+        validMarriagePartyData.setProofDescription(GetDataField(dataReader, marriagePartyProofDescriptionField), logsList, logTemplate)
+
+        validMarriagePartyData.setState(GetDataFieldAsInteger(dataReader, marriagePartyStateField, logsList, logTemplate), sqlDestConnection, logsList, logTemplate)
+        validMarriagePartyData.setEndReasonID(GetDataFieldAsInteger(dataReader, marriagePartyEndReasonIDField, logsList, logTemplate))
+        validMarriagePartyData.setPOB(GetDataFieldAsInteger(dataReader, marriagePartyPOBField, logsList, logTemplate), logsList, logTemplate)
+        validMarriagePartyData.setProofTypeID(GetDataFieldAsInteger(dataReader, marriagePartyProofTypeIDField, logsList, logTemplate), logsList, logTemplate)
+        validMarriagePartyData.setRaceID(GetDataFieldAsInteger(dataReader, marriagePartyRaceIDField, logsList, logTemplate))
+        validMarriagePartyData.setMarriageCount(GetDataFieldAsInteger(dataReader, marriagePartyMarriageCountField, logsList, logTemplate))
+        validMarriagePartyData.setCollege(GetDataFieldAsInteger(dataReader, marriagePartyCollegeField, logsList, logTemplate))
+        validMarriagePartyData.setEducation(GetDataFieldAsInteger(dataReader, marriagePartyEducationField, logsList, logTemplate))
+        validMarriagePartyData.setDOB(GetDataFieldAsDate(dataReader, marriagePartyDOBField, logsList, logTemplate))
+        validMarriagePartyData.setDateEnded(GetDataFieldAsDate(dataReader, marriagePartyDateEndedField, logsList, logTemplate))
+        validMarriagePartyData.setHasFelonyConviction(GetDataFieldAsBoolean(dataReader, marriagePartyHasFelonyConvictionField, logsList, logTemplate))
+        validMarriagePartyData.setIsFirstMarriage(GetDataFieldAsBoolean(dataReader, marriagePartyIsFirstMarriageField, logsList, logTemplate), logsList, logTemplate)
+
+        Return validMarriagePartyData.Validate()
+    End Function
+
+    ''' <summary>
+    ''' Builds the party's father or mother from the marriagePartyFather… or marriagePartyMother…
+    ''' full name and place of birth.
+    ''' </summary>
+    Private Function ValidateMarriagePartyOneParent(dataReader As Object, sqlDestConnection As SqlConnection, partyId As Integer, parentType As MarriagePartyParentsValidator.Type, logsList As List(Of ConversionLog), logTemplate As ConversionLog) As MarriagePartyParent
+        Dim validMarriagePartyParentData As New MarriagePartyParentsValidator()
+        Dim bFather As Boolean = (parentType = MarriagePartyParentsValidator.Type.Father)
+
+        validMarriagePartyParentData.setPartyID(partyId)
+        validMarriagePartyParentData.setType(parentType)
+        validMarriagePartyParentData.setFullName(GetDataField(dataReader, If(bFather, marriagePartyFatherFullNameField, marriagePartyMotherFullNameField)), logsList, logTemplate)
+        validMarriagePartyParentData.setPOB(GetDataFieldAsInteger(dataReader, If(bFather, marriagePartyFatherPOBField, marriagePartyMotherPOBField), logsList, logTemplate), sqlDestConnection, logsList, logTemplate)
+
+        Return validMarriagePartyParentData.Validate()
+    End Function
+
 End Module

@@ -1,3 +1,6 @@
+Imports System.IO
+Imports System.Data.SqlClient
+Imports ConversionStorage
 Imports ConversionStorage.DataController
 Imports ConversionStorage.Domain
 
@@ -72,5 +75,129 @@ Partial Module modMain
 
         Return marriageValidaor
     End Function
+
+    ''' <summary>
+    ''' Converts the page images of each document listed in imagesTable. The document number read
+    ''' from sImageDocumentNumField finds the converted DocID in ConversionKey; a document that was
+    ''' not converted is logged and skipped.
+    ''' </summary>
+    Public Sub ConvertImages(conSrc As Object, sqlDestConnection As SqlConnection)
+        Dim oleSrcCommand As Object = New OleDbCommand
+        Dim countSrcCommand As Object = New OleDbCommand
+
+        oleSrcCommand.Connection = conSrc
+        countSrcCommand.Connection = conSrc
+        oleSrcCommand.CommandText = "SELECT * FROM " & imagesTable
+        countSrcCommand.CommandText = "SELECT COUNT(*) FROM " & imagesTable
+
+        Dim status As New Status(Val(countSrcCommand.ExecuteScalar & ""))
+        Dim dataReader As OleDbDataReader = oleSrcCommand.ExecuteReader()
+
+        While dataReader.Read And Not frmMain.CheckBoxCancel.Checked
+            status.incrementCount()
+            Dim sDocNumber As String = GetDataField(dataReader, sImageDocumentNumField)
+            Dim iDocID As Integer = GetKeyId(sqlDestConnection, sDocNumber)
+            If iDocID > 0 Then
+                ProcessDocumentImages(iDocID, sDocNumber, status)
+            Else
+                WriteConversionLog(0, sDocNumber, String.Empty, String.Empty, String.Empty, String.Empty, "Document not converted, images skipped",
+                                   ConversionSections.Images.ToString(), EventType.Invalid_Entry.ToString().Replace("_", " "))
+            End If
+        End While
+        dataReader.Close()
+
+        oleSrcCommand.Dispose()
+        countSrcCommand.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Converts the page images of destination documents that have no Images row yet, for those
+    ''' whose source image exists. conSrc is not read.
+    ''' </summary>
+    Public Sub FixMissingImages(conSrc As Object, sqlDestConnection As SqlConnection)
+        Dim docsTable As New DataTable
+        ' Read in full first, so no reader is open on the destination while Images rows are added.
+        Using docsAdapter As New SqlDataAdapter("SELECT d.ID, d.DocNumber FROM Documents d LEFT JOIN Images i ON i.DocID = d.ID WHERE i.ID IS NULL", sqlDestConnection)
+            docsAdapter.Fill(docsTable)
+        End Using
+
+        Dim status As New Status(docsTable.Rows.Count)
+        For Each docRow As DataRow In docsTable.Rows
+            If frmMain.CheckBoxCancel.Checked Then Exit For
+            status.incrementCount()
+            ProcessDocumentImages(docRow("ID"), docRow("DocNumber") & "", status)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Splits one document's TIFF, docNumber.tif (or .tiff) in the folder of the department chosen
+    ''' in cboDeptImageList under txtSrcImages, into txtDestImages\DocID\docNumber-0001.tif and on,
+    ''' with one Images row a page file written. Pages are split into a work folder first, so
+    ''' radCopySkip keeps a page file already there and adds no row for it; radCopy overwrites it,
+    ''' and radMove also deletes the source once it is split. A missing or unreadable source is
+    ''' logged and the document skipped.
+    ''' </summary>
+    Public Sub ProcessDocumentImages(iDocID As Integer, sDocNumber As String, status As Status)
+        Dim sDeptFolder As String = realPropertySourceImageFolder
+        Select Case frmMain.cboDeptImageList.Text
+            Case "MARRIAGE", MARRIAGE_APP_DEPT_NAME
+                sDeptFolder = marriagesSourceImageFolder
+            Case BIRTH_DEPT_NAME
+                sDeptFolder = birthSourceImageFolder
+            Case DEATH_DEPT_NAME
+                sDeptFolder = deathSourceImageFolder
+        End Select
+        Dim sSourceFile As String = Path.Combine(frmMain.txtSrcImages.Text, sDeptFolder, sDocNumber & ".tif")
+        If Not File.Exists(sSourceFile) AndAlso File.Exists(sSourceFile & "f") Then sSourceFile &= "f"
+        Dim sWorkFolder As String = Path.Combine(Path.GetTempPath(), "SolraLixImages" & iDocID)
+
+        Try
+            status.UpdateStatus("Converting images for doc# " & sDocNumber, False)
+            If Not File.Exists(sSourceFile) Then
+                WriteConversionLog(iDocID, sDocNumber, sSourceFile, String.Empty, String.Empty, String.Empty, "Source image not found",
+                                   ConversionSections.Images.ToString(), EventType.Missing_Image.ToString().Replace("_", " "))
+                Return
+            End If
+
+            Dim sDestFolder As String = Path.Combine(frmMain.txtDestImages.Text, iDocID.ToString())
+            Directory.CreateDirectory(sWorkFolder)
+            Directory.CreateDirectory(sDestFolder)
+            Dim tiffSplitter As New ElteRix.TIFFUtility
+            tiffSplitter.SplitMultiPageTiff(sSourceFile, sDocNumber, sWorkFolder, Nothing)
+
+            ' The splitter logs a file it cannot open and writes no page for it.
+            Dim pageFiles() As String = Directory.GetFiles(sWorkFolder)
+            If pageFiles.Length = 0 Then
+                WriteConversionLog(iDocID, sDocNumber, sSourceFile, String.Empty, String.Empty, String.Empty, "Source image could not be read",
+                                   ConversionSections.Images.ToString(), EventType.Exception.ToString())
+                Return
+            End If
+
+            ' Page numbers in the names have four digits, so name order is page order.
+            Array.Sort(pageFiles)
+            For iPage As Integer = 1 To pageFiles.Length
+                Dim sFileName As String = Path.GetFileName(pageFiles(iPage - 1))
+                Dim sDestFile As String = Path.Combine(sDestFolder, sFileName)
+                If File.Exists(sDestFile) Then
+                    If frmMain.radCopySkip.Checked Then Continue For
+                    File.Delete(sDestFile)
+                End If
+                File.Move(pageFiles(iPage - 1), sDestFile)
+
+                Dim imagesValid As New ImagesValidator
+                imagesValid.setDocID(iDocID)
+                imagesValid.setFileName(sFileName)
+                imagesValid.setPageNumber(iPage)
+                imagesValid.setRelativePath(iDocID.ToString())
+                DataController.Images.StoreImage(imagesValid.Validate())
+            Next
+
+            If frmMain.radMove.Checked Then File.Delete(sSourceFile)
+        Catch ex As Exception
+            ConversionLogWriter.LogException(iDocID, sDocNumber, ConversionSections.Images, "Exception occurred while converting images", ex, EventType.Exception)
+        Finally
+            If Directory.Exists(sWorkFolder) Then Directory.Delete(sWorkFolder, True)
+        End Try
+    End Sub
 
 End Module

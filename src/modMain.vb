@@ -860,6 +860,20 @@ Partial Module modMain
 
     End Sub
 
+    ''' <summary>
+    ''' A typed date such as 12182026, 121826, 12/18/26, 12-18-2026 or 2026-12-18 comes back as
+    ''' 12/18/2026 (MM/dd/yyyy); text that is no such date comes back as typed.
+    ''' </summary>
+    Public Function AutoFormatDate(text As String) As String
+        Dim dtDate As Date
+        Dim sFormats() As String = {"MMddyyyy", "MMddyy", "M/d/yyyy", "M/d/yy", "M-d-yyyy", "M-d-yy", "yyyy-M-d"}
+
+        If Date.TryParseExact(Trim(text), sFormats, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, dtDate) Then
+            Return dtDate.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture)
+        End If
+        Return text
+    End Function
+
 #End Region
 
 End Module

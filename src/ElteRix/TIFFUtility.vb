@@ -1,7 +1,6 @@
 Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.IO
-Imports System.Text
 Imports System.Drawing.Imaging.Encoder
 Imports System.Runtime.InteropServices
 Imports ConversionStorage
@@ -88,7 +87,10 @@ Public Class TIFFUtility
                     End If
 
                     ' Save the selected frame  as a TIFF
-                    tiffImage.Save(destinationPath & currentPage, tiffCodecInfo, tiffEncoderParams)
+                    ' A copy holds the selected frame alone; libgdiplus saves every frame of tiffImage.
+                    Using pageImage As New Bitmap(tiffImage)
+                        pageImage.Save(destinationPath & currentPage, tiffCodecInfo, tiffEncoderParams)
+                    End Using
 
                 Next
                 ' Dispose of the image object 
@@ -152,7 +154,9 @@ Public Class TIFFUtility
 
 
                     ' Save the selected frame  as a TIFF
-                    tiffImage.Save(destinationPath & currentPage, tiffCodecInfo, tiffEncoderParams)
+                    Using pageImage As New Bitmap(tiffImage)
+                        pageImage.Save(destinationPath & currentPage, tiffCodecInfo, tiffEncoderParams)
+                    End Using
 
                 Next
                 ' Dispose of the image object 
