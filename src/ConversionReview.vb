@@ -46,7 +46,7 @@ Namespace Global.ConversionReview
                 Dim iGaps As Integer = 0
                 Dim iMissing As Long = 0
                 For i As Integer = 1 To numbered.Count - 1
-                    Dim before As KeyValuePair(Of Long, DataRow) = numbered(i - 1)
+                    Dim before = numbered(i - 1)
                     If numbered(i).Key <= before.Key + 1 Then Continue For
                     Dim sDocNumber As String = before.Value("DocNumber") & ""
                     ' The expected number keeps the width of a zero-padded number, e.g. 000123 -> 000124.
@@ -95,21 +95,21 @@ Namespace Global.ConversionReview
         ''' documents no license points to, and licenses without parties.
         ''' </summary>
         Public Sub DoMarriageLicenseBalanceReport(con As SqlConnection, logFolder As String)
-            Dim problems As New List(Of KeyValuePair(Of String, DataTable)) From {
-                New KeyValuePair(Of String, DataTable)("License without document", GetRows(con, "SELECT ml.LicenseNumber, ml.ID, ml.DocID, d.DocNumber FROM MarriageLicenses ml LEFT JOIN Documents d ON d.ID = ml.DocID OR d.ID = ml.RecordedDocID WHERE d.ID IS NULL ORDER BY ml.LicenseNumber")),
-                New KeyValuePair(Of String, DataTable)("Document without license", GetRows(con, "SELECT ml.LicenseNumber, ml.ID, d.ID, d.DocNumber FROM Documents d JOIN Departments dp ON dp.ID = d.DepartmentID LEFT JOIN MarriageLicenses ml ON ml.DocID = d.ID OR ml.RecordedDocID = d.ID WHERE dp.DeptName = @DeptName AND ml.ID IS NULL ORDER BY d.DocNumber", "@DeptName", MARRIAGE_DEPT_NAME)),
-                New KeyValuePair(Of String, DataTable)("License without parties", GetRows(con, "SELECT ml.LicenseNumber, ml.ID, ml.DocID, d.DocNumber FROM MarriageLicenses ml LEFT JOIN MarriageParties mp ON mp.LicenseID = ml.ID LEFT JOIN Documents d ON d.ID = ml.DocID WHERE mp.ID IS NULL ORDER BY ml.LicenseNumber"))}
+            Dim problems As New Dictionary(Of String, DataTable) From {
+                {"License without document", GetRows(con, "SELECT ml.LicenseNumber, ml.ID, ml.DocID, d.DocNumber FROM MarriageLicenses ml LEFT JOIN Documents d ON d.ID = ml.DocID OR d.ID = ml.RecordedDocID WHERE d.ID IS NULL ORDER BY ml.LicenseNumber")},
+                {"Document without license", GetRows(con, "SELECT ml.LicenseNumber, ml.ID, d.ID, d.DocNumber FROM Documents d JOIN Departments dp ON dp.ID = d.DepartmentID LEFT JOIN MarriageLicenses ml ON ml.DocID = d.ID OR ml.RecordedDocID = d.ID WHERE dp.DeptName = @DeptName AND ml.ID IS NULL ORDER BY d.DocNumber", "@DeptName", MARRIAGE_DEPT_NAME)},
+                {"License without parties", GetRows(con, "SELECT ml.LicenseNumber, ml.ID, ml.DocID, d.DocNumber FROM MarriageLicenses ml LEFT JOIN MarriageParties mp ON mp.LicenseID = ml.ID LEFT JOIN Documents d ON d.ID = ml.DocID WHERE mp.ID IS NULL ORDER BY ml.LicenseNumber")}}
 
             Dim lines As New List(Of String) From {
                 CsvLine("Item", "Count"),
                 CsvLine("Marriage licenses", GetRows(con, "SELECT COUNT(*) AS LicenseCount FROM MarriageLicenses").Rows(0)(0)),
                 CsvLine(MARRIAGE_DEPT_NAME & " documents", GetRows(con, "SELECT COUNT(d.ID) AS DocCount FROM Documents d JOIN Departments dp ON dp.ID = d.DepartmentID WHERE dp.DeptName = @DeptName", "@DeptName", MARRIAGE_DEPT_NAME).Rows(0)(0))}
-            For Each problem As KeyValuePair(Of String, DataTable) In problems
+            For Each problem In problems
                 lines.Add(CsvLine(problem.Key, problem.Value.Rows.Count))
             Next
             lines.Add("")
             lines.Add(CsvLine("Problem", "License Number", "License ID", "Doc ID", "Doc Number"))
-            For Each problem As KeyValuePair(Of String, DataTable) In problems
+            For Each problem In problems
                 For Each row As DataRow In problem.Value.Rows
                     lines.Add(CsvLine(New Object() {problem.Key}.Concat(row.ItemArray).ToArray()))
                 Next

@@ -87,9 +87,10 @@ Public Class TIFFUtility
                     End If
 
                     ' Save the selected frame  as a TIFF
-                    ' A copy holds the selected frame alone; libgdiplus saves every frame of tiffImage.
+                    ' A copy holds the selected frame alone (libgdiplus saves every frame of tiffImage), and the
+                    ' full path maps the backslash for libgdiplus, which opens the file itself (MONO_IOMAP).
                     Using pageImage As New Bitmap(tiffImage)
-                        pageImage.Save(destinationPath & currentPage, tiffCodecInfo, tiffEncoderParams)
+                        pageImage.Save(Path.GetFullPath(destinationPath & currentPage), tiffCodecInfo, tiffEncoderParams)
                     End Using
 
                 Next
@@ -155,7 +156,7 @@ Public Class TIFFUtility
 
                     ' Save the selected frame  as a TIFF
                     Using pageImage As New Bitmap(tiffImage)
-                        pageImage.Save(destinationPath & currentPage, tiffCodecInfo, tiffEncoderParams)
+                        pageImage.Save(Path.GetFullPath(destinationPath & currentPage), tiffCodecInfo, tiffEncoderParams)
                     End Using
 
                 Next

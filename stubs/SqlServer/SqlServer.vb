@@ -46,8 +46,7 @@ Module SqlServer
         Dim sPath As String = Path.Combine(msDataFolder, sName & ".db")
         If File.Exists(sPath) Then Return
         Try
-            Using catalog As New SqliteConnection("Data Source=" & sPath)
-                catalog.Open()
+            Using catalog As SqliteConnection = OpenCatalog(sPath)
                 For Each sStatement In TSql.Statements(File.ReadAllText(sScript))
                     Using command As New SqliteCommand(sStatement, catalog)
                         command.ExecuteNonQuery()
@@ -60,6 +59,16 @@ Module SqlServer
             Environment.Exit(1)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Opens a catalog file in write-ahead-log mode: a commit does not wait for the disk, and readers
+    ''' do not block writers. (Mono.Data.Sqlite sets the journal mode on every open, DELETE unless told.)
+    ''' </summary>
+    Public Function OpenCatalog(sPath As String) As SqliteConnection
+        Dim catalog As New SqliteConnection("Data Source=" & sPath & ";Journal Mode=WAL")
+        catalog.Open()
+        Return catalog
+    End Function
 
     ''' <summary>
     ''' The catalog file for a login's database name, matched without case; Nothing if none.

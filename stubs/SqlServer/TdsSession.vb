@@ -35,19 +35,22 @@ Public Class TdsSession
             Dim iType As Integer
             Dim aMessage As Byte() = ReadMessage(iType)
             While aMessage IsNot Nothing
-                If Environment.GetEnvironmentVariable("TDS_DEBUG") <> "" Then Console.Error.WriteLine("RECV " & iType & " " & BitConverter.ToString(aMessage.Take(400).ToArray()))
-                Select Case iType
-                    Case &H12 : PreLogin()
-                    Case &H10 : Login(aMessage)
-                    Case &H1
-                        Dim iHeaders As Integer = BitConverter.ToInt32(aMessage, 0)
-                        RunBatch(Encoding.Unicode.GetString(aMessage, iHeaders, aMessage.Length - iHeaders), New Dictionary(Of String, Object), False)
-                    Case &H3 : RunProcedure(aMessage)
-                    Case &H6 : WriteDone(&HFD, &H20, 0, 0)
-                    Case Else
-                        WriteError(50000, "TDS request type " & iType & " is not supported.")
-                        WriteDone(&HFD, 2, 0, 0)
-                End Select
+                Try
+                    Select Case iType
+                        Case &H12 : PreLogin()
+                        Case &H10 : Login(aMessage)
+                        Case &H1
+                            Dim iHeaders As Integer = BitConverter.ToInt32(aMessage, 0)
+                            RunBatch(Encoding.Unicode.GetString(aMessage, iHeaders, aMessage.Length - iHeaders), New Dictionary(Of String, Object), False)
+                        Case &H3 : RunProcedure(aMessage)
+                        Case &H6 : WriteDone(&HFD, &H20, 0, 0)
+                        Case Else : Throw New NotSupportedException("TDS request type " & iType & " is not supported.")
+                    End Select
+                Catch ex As Exception
+                    mReply.SetLength(0)
+                    WriteError(50000, ex.Message)
+                    WriteDone(&HFD, 2, 0, 0)
+                End Try
                 Send()
                 aMessage = ReadMessage(iType)
             End While
@@ -103,7 +106,6 @@ Public Class TdsSession
             iOffset += iLength
         Loop Until iOffset >= aMessage.Length
         packets.WriteTo(mStream)
-        If Environment.GetEnvironmentVariable("TDS_DEBUG") <> "" Then Console.Error.WriteLine("SEND " & BitConverter.ToString(aMessage.Take(600).ToArray()))
     End Sub
 
     ''' <summary>
@@ -127,8 +129,7 @@ Public Class TdsSession
             WriteDone(&HFD, 2, 0, 0)
             Return
         End If
-        mCatalog = New SqliteConnection("Data Source=" & sPath)
-        mCatalog.Open()
+        mCatalog = SqlServer.OpenCatalog(sPath)
         Dim iPacketSize As Integer = Math.Max(512, Math.Min(32767, BitConverter.ToInt32(aLogin, 8)))
         WriteToken(&HE3, {1}, TextBytes(sDatabase), TextBytes("master"))
         WriteToken(&HE3, {7, 5}, maCollation, {0})
@@ -282,7 +283,8 @@ Public Class TdsSession
 
     ''' <summary>
     ''' Writes COLMETADATA and one ROW per result row; returns the row count. A column's type comes from
-    ''' its values (whole numbers int, or bigint past int's range), else from its declared type.
+    ''' its values (whole numbers int, or bigint past int's range; an expression's text in the stored
+    ''' date format datetime), else from its declared type.
     ''' </summary>
     Private Function WriteRows(reader As SqliteDataReader) As Long
         Dim rows As New List(Of Object())
@@ -299,7 +301,7 @@ Public Class TdsSession
             Dim sDeclared As String = reader.GetDataTypeName(i).ToLowerInvariant()
             For Each aRow In rows
                 Dim cKind As Char = KindOf(sDeclared, aRow(i))
-                If aKinds(i) = Nothing OrElse aKinds(i) = "n"c OrElse (aKinds(i) = "i"c AndAlso cKind = "l"c) Then aKinds(i) = cKind
+                If aKinds(i) = Nothing OrElse aKinds(i) = "n"c OrElse {"il", "if", "lf", "ts"}.Contains(aKinds(i) & cKind) Then aKinds(i) = cKind
             Next
             If aKinds(i) = Nothing OrElse aKinds(i) = "n"c Then aKinds(i) = KindOf(sDeclared, Nothing)
             Dim scale As Match = Regex.Match(sDeclared, ",\s*(\d+)")
@@ -348,6 +350,7 @@ Public Class TdsSession
             Case TypeCode.Decimal : Return "m"c
             Case TypeCode.Boolean : Return "b"c
             Case TypeCode.DateTime : Return "t"c
+            Case TypeCode.String : If sDeclared = "" AndAlso Regex.IsMatch(oValue, "^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d\.\d{3}$") Then Return "t"c
         End Select
         Return "s"c
     End Function
