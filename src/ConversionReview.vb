@@ -25,7 +25,7 @@ Namespace Global.ConversionReview
 
             For Each dept As DataRow In GetRows(con, "SELECT ID, DeptName FROM Departments ORDER BY DeptName").Rows
                 Dim sDeptName As String = dept("DeptName") & ""
-                status.UpdateStatus("Balancing department " & sDeptName, False)
+                status.UpdateStatus("Balancing department " & sDeptName, True)
                 If bStoreGaps Then ExecuteSql(con, "DELETE FROM ConvReviewMissingDocsDB WHERE DepartmentID = @DepartmentID", "@DepartmentID", dept("ID"))
 
                 ' One row per document: a document with several instruments keeps its first one.
@@ -73,7 +73,7 @@ Namespace Global.ConversionReview
                 summaryLines.Add("")
                 AddRows(summaryLines, GetRows(con, "SELECT ConversionSection, Type, COUNT(*) AS LogCount FROM ConversionLog GROUP BY ConversionSection, Type ORDER BY ConversionSection, Type"), "Conversion Section", "Type", "Count")
             End If
-            status.UpdateStatus("Balancing report written to " & WriteReport(logFolder, "BalancingReport.csv", summaryLines), False)
+            status.UpdateStatus("Balancing report written to " & WriteReport(logFolder, "BalancingReport.csv", summaryLines), True)
         End Sub
 
         ''' <summary>
@@ -141,7 +141,7 @@ Namespace Global.ConversionReview
         Public Sub FindDocumentsWithoutImages(con As SqlConnection, status As Status)
             Dim docs As DataTable = GetRows(con, "SELECT d.ID, d.DocNumber FROM Documents d LEFT JOIN Images im ON im.DocID = d.ID WHERE im.ID IS NULL ORDER BY d.ID")
             For Each doc As DataRow In docs.Rows
-                status.UpdateStatus("Document without images: " & doc("DocNumber"), False)
+                status.UpdateStatus("Document without images: " & doc("DocNumber"), True)
                 WriteConversionLog(CInt(doc("ID")), doc("DocNumber") & "", "", "", "", "", "Document has no images",
                                    ConversionSections.Images.ToString(), EventType.Missing_Image.ToString().Replace("_", " "))
             Next

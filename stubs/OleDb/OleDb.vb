@@ -100,8 +100,15 @@ Namespace Global.OleDb
             End Set
         End Property
 
+        ''' <summary>
+        ''' SQLOLEDB opens another connection when one already has a result set open, so each reader
+        ''' gets a connection of its own, closed with the reader.
+        ''' </summary>
         Public Function ExecuteReader() As Global.OleDbDataReader
-            Return New Global.OleDbDataReader(mSql.ExecuteReader())
+            Dim readerConnection As New SqlConnection(mSql.Connection.ConnectionString)
+            readerConnection.Open()
+            Dim readerCommand As New SqlCommand(CommandText, readerConnection) With {.CommandTimeout = CommandTimeout}
+            Return New Global.OleDbDataReader(readerCommand.ExecuteReader(CommandBehavior.CloseConnection))
         End Function
 
         Public Function ExecuteScalar() As Object
