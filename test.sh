@@ -8,7 +8,7 @@ install_packages
 dotnet build SolraLix.slnx -nologo -v q || exit 1
 
 data=$(mktemp -d)
-port=14330
+port=${SOLRALIX_TEST_PORT:-14330}
 start_sql_server "$data" "$port" || exit 1
 trap 'kill $SQL_PID 2>/dev/null; rm -rf "$data"' EXIT
 export SOLRALIX_TEST_SERVER="127.0.0.1,$port" SOLRALIX_TEST_DATA="$data"

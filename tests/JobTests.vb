@@ -46,10 +46,18 @@ Public Class JobTests
                  texts = Answering(AddressOf main.CheckDestinationToolStripMenuItem1.PerformClick)
                  Console.WriteLine("texts " & String.Join(";", texts))
                  main.txtDate.Text = "12182026"
+                 main.txtDate.Select()
+                 Console.WriteLine("active " & main.ActiveControl.Name)
+                 main.txtStartDoc.Select()
+                 Console.WriteLine("date select " & main.txtDate.Text)
+                 main.txtDate.Text = "12182026"
+                 main.Activate()
                  main.txtDate.Focus()
+                 Application.DoEvents()
+                 Console.WriteLine("focused " & main.txtDate.Focused)
                  main.txtStartDoc.Focus()
                  Application.DoEvents()
-                 Console.WriteLine("date " & main.txtDate.Text)
+                 Console.WriteLine("date focus " & main.txtDate.Text)
              End Sub)
     End Sub
 End Class
