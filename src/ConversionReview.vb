@@ -1,6 +1,5 @@
 Imports System.Data.SqlClient
 Imports System.IO
-Imports ConversionStorage
 Imports SolraLix
 
 Namespace Global.ConversionReview

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Data.SqlClient
-Imports ConversionStorage
 Imports ConversionStorage.DataController
 Imports ConversionStorage.Domain
 
@@ -140,7 +139,7 @@ Partial Module modMain
     Public Sub ProcessDocumentImages(iDocID As Integer, sDocNumber As String, status As Status)
         Dim sDeptFolder As String = realPropertySourceImageFolder
         Select Case frmMain.cboDeptImageList.Text
-            Case "MARRIAGE", MARRIAGE_APP_DEPT_NAME
+            Case MARRIAGE_DEPT_NAME, MARRIAGE_APP_DEPT_NAME
                 sDeptFolder = marriagesSourceImageFolder
             Case BIRTH_DEPT_NAME
                 sDeptFolder = birthSourceImageFolder
