@@ -13,7 +13,7 @@ Friend Module Fixture
     Public ReadOnly DataFolder As String = Environment.GetEnvironmentVariable("SOLRALIX_TEST_DATA")
     Public ReadOnly ProjectFolder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."))
     Private ReadOnly mWork As New Concurrent.BlockingCollection(Of Action)
-    Private ReadOnly mUiThread As New Lazy(Of Thread)(AddressOf StartUiThread)
+    Private ReadOnly mUiThread As Thread = StartUiThread()
     Private ReadOnly mLegacy As New Lazy(Of String)(Function() NewCatalog("Legacy", "stubs/SqlServer/Legacy.sql"))
 
     ''' <summary>
@@ -43,7 +43,6 @@ Friend Module Fixture
     Public Sub OnUi(steps As Action)
         Dim failure As Exception = Nothing
         Dim done As New ManualResetEventSlim()
-        mUiThread.Value.GetType()
         mWork.Add(Sub()
                       Try
                           steps()
@@ -106,8 +105,11 @@ Friend Module Fixture
                                            answered.Add(window)
                                            Dim message As FieldInfo = window.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                                            texts.Add(If(message Is Nothing, window.Text, message.GetValue(window)))
-                                           If answer IsNot Nothing Then answer(window)
-                                           If window.Visible Then window.Close()
+                                           Try
+                                               If answer IsNot Nothing Then answer(window)
+                                           Finally
+                                               If window.Visible AndAlso window.DialogResult = DialogResult.None Then window.Close()
+                                           End Try
                                        Next
                                    End Sub
             timer.Start()
@@ -181,9 +183,19 @@ Friend Module Fixture
     End Function
 
     ''' <summary>
-    ''' The first column of a query's rows as text, joined by "|", e.g. "Oak Hills|Riverside".
+    ''' A query's rows as text: values joined by ",", rows by "|", e.g. "Oak Hills,OAK|Riverside,RIV".
     ''' </summary>
-    Public Function Column(catalog As String, sql As String, ParamArray values() As Object) As String
-        Return String.Join("|", Rows(catalog, sql, values).Select(Function(r) r(0) & ""))
+    Public Function Query(catalog As String, sql As String, ParamArray values() As Object) As String
+        Return String.Join("|", Rows(catalog, sql, values).Select(Function(r) String.Join(",", r.ItemArray)))
     End Function
+
+    ''' <summary>
+    ''' A TIFF of the given number of blank pages, made with ImageMagick (libgdiplus saves one page).
+    ''' </summary>
+    Public Sub MakeTiff(file As String, pages As Integer)
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Using magick = Process.Start(New ProcessStartInfo("convert", "-size 16x16 " & String.Join(" ", Enumerable.Repeat("xc:white", pages)) & " """ & file & """") With {.UseShellExecute = False})
+            magick.WaitForExit()
+        End Using
+    End Sub
 End Module
