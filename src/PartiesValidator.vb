@@ -18,15 +18,7 @@ Public Class PartiesValidator
         End If
     End Sub
 
-    ''' <summary>
-    ''' Sort orders start at 1. A lower value is logged as an invalid range and the party is
-    ''' sorted first.
-    ''' </summary>
     Public Sub setSortOrder(SortOrder As Integer, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
-        If SortOrder < 1 Then
-            ConversionLogWriter.logErrorMessages("SortOrder", GlobalMethods.EventType.Invalid_Range.ToString.Replace("_", " "), "Invalid Sort Order", "SortOrder must be 1 or more, using 1", SortOrder, "1", logs, logTemplate)
-            SortOrder = 1
-        End If
         iSortOrder = SortOrder
     End Sub
 
