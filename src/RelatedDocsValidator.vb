@@ -17,12 +17,10 @@ Public Class RelatedDocsValidator
     End Sub
 
     ''' <summary>
-    ''' Document numbers hold 20 characters, as everywhere in the conversion. With bTruncate set,
-    ''' longer text is cut and logged as a Truncation (logTemplate may be Nothing); without it, it
-    ''' throws ArgumentOutOfRangeException.
+    ''' Document numbers hold 20 characters, as everywhere in the conversion; longer text is cut and
+    ''' logged as a Truncation (logTemplate may be Nothing).
     ''' </summary>
     Public Sub setRelatedDocNumber(RelatedDocNumber As String, bTruncate As Boolean, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
-        If Not bTruncate AndAlso Len(RelatedDocNumber) > 20 Then Throw New ArgumentOutOfRangeException("RelatedDocNumber", "RelatedDocNumber must be 20 characters or fewer")
         sRelatedDocNumber = GlobalMethods.CheckStringForLengthError(RelatedDocNumber, "RelatedDocNumber", 20, logs, logTemplate)
     End Sub
 

@@ -1,20 +1,18 @@
 Imports ConversionStorage.Domain
 ''' <summary>
 ''' Collects one subdivision's name and code and builds a Subdivision. Both columns hold 255
-''' characters. With bTruncate set, longer text is cut to 255 and a Truncation entry built from
-''' logTemplate goes into logs; without it, longer text throws ArgumentOutOfRangeException.
+''' characters; longer text is cut to 255 and a Truncation entry built from logTemplate goes into
+''' logs (every caller asks for truncation through bTruncate).
 ''' </summary>
 Public Class SubdivisionsValidator
     Private sName As String = String.Empty
     Private sCode As String = String.Empty
 
     Public Sub setSubdivisionName(Name As String, bTruncate As Boolean, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
-        If Not bTruncate AndAlso Len(Name) > 255 Then Throw New ArgumentOutOfRangeException("Name", "Subdivision name must be 255 characters or fewer")
         sName = GlobalMethods.CheckStringForLengthError(Name, "Subdivision Name", 255, logs, logTemplate)
     End Sub
 
     Public Sub setSubdivisionCode(Code As String, bTruncate As Boolean, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
-        If Not bTruncate AndAlso Len(Code) > 255 Then Throw New ArgumentOutOfRangeException("Code", "Subdivision code must be 255 characters or fewer")
         sCode = GlobalMethods.CheckStringForLengthError(Code, "Subdivision Code", 255, logs, logTemplate)
     End Sub
 
