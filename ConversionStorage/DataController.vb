@@ -256,4 +256,8 @@ Public Class ImagesProvider
     Public Sub StoreImage(image As Image)
         DataController.Insert("Images", {image})
     End Sub
+
+    Public Function GetImage(docID As Integer, fileName As String) As Image
+        Return DataController.Find(Of Image)("Images", "DocID = @p0 AND FileName = @p1", docID, fileName)
+    End Function
 End Class

@@ -131,10 +131,10 @@ Partial Module modMain
     ''' <summary>
     ''' Splits one document's TIFF, docNumber.tif (or .tiff) in the folder of the department chosen
     ''' in cboDeptImageList under txtSrcImages, into txtDestImages\DocID\docNumber-0001.tif and on,
-    ''' with one Images row a page file written. Pages are split into a work folder first, so
-    ''' radCopySkip keeps a page file already there and adds no row for it; radCopy overwrites it,
-    ''' and radMove also deletes the source once it is split. A missing or unreadable source is
-    ''' logged and the document skipped.
+    ''' with one Images row a page. Pages are split into a work folder first, so radCopySkip keeps a
+    ''' page file already there and adds no row for it; radCopy overwrites it and stores a row only
+    ''' when the page has none, and radMove also deletes the source once it is split. A missing or
+    ''' unreadable source is logged and the document skipped.
     ''' </summary>
     Public Sub ProcessDocumentImages(iDocID As Integer, sDocNumber As String, status As Status)
         Dim sDeptFolder As String = realPropertySourceImageFolder
@@ -188,7 +188,7 @@ Partial Module modMain
                 imagesValid.setFileName(sFileName)
                 imagesValid.setPageNumber(iPage)
                 imagesValid.setRelativePath(iDocID.ToString())
-                DataController.Images.StoreImage(imagesValid.Validate())
+                If DataController.Images.GetImage(iDocID, sFileName) Is Nothing Then DataController.Images.StoreImage(imagesValid.Validate())
             Next
 
             If frmMain.radMove.Checked Then File.Delete(sSourceFile)

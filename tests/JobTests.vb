@@ -287,13 +287,15 @@ Public Class JobTests
                  End Using
                  Assert.Equal("2020004", Query("J20", "SELECT DocNumber FROM ConversionLog WHERE Type = @p0", "Missing Image"))
 
+                 ConvertWith(main)
+                 Assert.Equal("3", Query("J20", "SELECT COUNT(*) FROM Images"))
                  main.radCopySkip.Checked = True
                  ConvertWith(main)
                  Assert.Equal("3", Query("J20", "SELECT COUNT(*) FROM Images"))
                  Assert.True(sources.All(AddressOf File.Exists))
                  main.radMove.Checked = True
                  ConvertWith(main)
-                 Assert.Equal("6", Query("J20", "SELECT COUNT(*) FROM Images"))
+                 Assert.Equal("3", Query("J20", "SELECT COUNT(*) FROM Images"))
                  Assert.False(sources.Any(AddressOf File.Exists))
              End Sub)
     End Sub

@@ -1,3 +1,6 @@
+' Stand-in for the maker's DocuProSecUtil library, which can't be had here. The program calls only
+' Security.Encrypt, to encrypt a marriage party's SSN before it is stored; this does that with the
+' framework's AES.
 Imports System.Security.Cryptography
 Imports System.Text
 
