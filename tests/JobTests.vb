@@ -289,9 +289,12 @@ Public Class JobTests
 
                  ConvertWith(main)
                  Assert.Equal("3", Query("J20", "SELECT COUNT(*) FROM Images"))
+                 Dim keptPage = Path.Combine(main.txtDestImages.Text, "2", "2020002-0001.tif")
+                 File.WriteAllText(keptPage, "kept")
                  main.radCopySkip.Checked = True
                  ConvertWith(main)
                  Assert.Equal("3", Query("J20", "SELECT COUNT(*) FROM Images"))
+                 Assert.Equal("kept", File.ReadAllText(keptPage))
                  Assert.True(sources.All(AddressOf File.Exists))
                  main.radMove.Checked = True
                  ConvertWith(main)
