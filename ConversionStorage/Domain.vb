@@ -104,6 +104,8 @@ Namespace Domain
         Public Property ExpirationDate As Date?
         Public Property MortgageAmount As Decimal?
         Public Property eRecorded As Boolean
+        Public Property Exempt As Boolean
+        Public Property Charged As Boolean
     End Class
 
     ''' <summary>

@@ -305,14 +305,14 @@ Public Class DocumentsValidator
     End Sub
 
     ''' <summary>
-    ''' Returns Nothing when no document number was set, and the caller has to skip that row. Fields
-    ''' whose setters were never called keep their defaults: empty strings, 0, Nothing for optional
-    ''' dates and amounts, and the construction time for the stamps.
+    ''' Returns Nothing when no document number or recording date was set, and the caller has to
+    ''' skip that row. Fields whose setters were never called keep their defaults: empty strings, 0,
+    ''' Nothing for optional dates and amounts, and the construction time for the stamps.
     ''' </summary>
     Public Function Validate(ByRef logs As List(Of ConversionLog)) As Document
         Dim doc As Document
         'If DocNumber or RecordDateTime is not set no doc will be created
-        If Not String.IsNullOrEmpty(sDocNumber) AndAlso Not IsNothing(dtRecordDateTime) Then
+        If Not String.IsNullOrEmpty(sDocNumber) AndAlso dtRecordDateTime <> Nothing Then
             doc = New Document With {.DocNumber = sDocNumber, .DocumentDate = dtDocDate, .RecordDateTime = dtRecordDateTime,
                                      .DepartmentID = iDeptID, .CustomerID = iCustID, .ReceivedFrom = sReceivedFrom,
                                      .ReturnTo = sReturnTo, .ReturnAdd1 = sReturnAdd1, .ReturnAdd2 = sReturnAdd2,
@@ -322,7 +322,7 @@ Public Class DocumentsValidator
                                      .FileNumber = sFileNumber, .TitleNumber = sTitleNumber, .CreateDateTime = dtCreateDateTime,
                                      .CreatorID = iCreatorID, .LastModDateTime = dtLastModDateTime, .LastModID = iLastModID,
                                      .ValidatedDate = dtValidatedDate, .Paid = dPaid, .ExpirationDate = dtExpirationDate,
-                                     .MortgageAmount = dMortgageAmount, .eRecorded = bERecorded}
+                                     .MortgageAmount = dMortgageAmount, .eRecorded = bERecorded, .Exempt = bExempt, .Charged = bCharged}
         Else
             doc = Nothing
         End If

@@ -88,7 +88,7 @@ Public Class LegalsValidator
     ''' break first, so "A" then "B" gives "A", newline, "B".
     ''' </summary>
     Public Sub setNotes(Notes As String)
-        If (Not String.IsNullOrEmpty(sNotes)) Then
+        If (Not String.IsNullOrEmpty(sNotes)) AndAlso Not String.IsNullOrEmpty(Notes) Then
             sNotes &= Environment.NewLine & Notes
         Else
             sNotes &= Notes

@@ -105,6 +105,7 @@ Partial Public Class frmMain
             cboInstruments.Items.Add(dr("Name") & "")
         End While
         dr.Close()
+        conn.Close()
     End Sub
 
     ''' <summary>
@@ -140,6 +141,7 @@ Partial Public Class frmMain
             cboDepartments.Items.Add(dr("DeptName") & "")
         End While
         dr.Close()
+        conn.Close()
     End Sub
 
     ''' <summary>

@@ -46,12 +46,12 @@ Partial Public Class frmMain
         mWarning = False
         ConversionLogProvider.WarningCount = 0
 
-        'fix path if necessary
-        If Not sSourceFiles.EndsWith("\") Then sSourceFiles &= "\"
-
         ' use odbc connection if necessary
         Dim sourceConn As OdbcConnection = New OdbcConnection
         sSourceFiles = txtSrcFiles.Text
+
+        'fix path if necessary
+        If Not sSourceFiles.EndsWith("\") Then sSourceFiles &= "\"
 
         ' ODBC finds drivers by their exact registered name, so this text must match the text
         ' driver installed on the machine. dbq names the folder that holds the source files.
@@ -125,11 +125,6 @@ Partial Public Class frmMain
             oCmd.Dispose()
         End If
 
-        ' The cursor and form state are reset only near the end of Convert. An exception from any
-        ' step leaves the method without resetting them.
-        Me.Cursor = Cursors.WaitCursor
-        SetFormState(False)
-
         ' Ensures the log file lands inside the folder. For example, "C:\Logs" becomes
         ' "C:\Logs\ConversionLog.txt".
         If Not strLogFolder.EndsWith("\") Then
@@ -141,166 +136,174 @@ Partial Public Class frmMain
         mLogFileFileStream = New FileStream(strLogFolder & "ConversionLog.txt", FileMode.Create)
         mLogFileStreamWriter = New StreamWriter(mLogFileFileStream)
 
-        ' DocID 0 and empty document fields mark run-level events rather than a record.
-        ' Underscores become spaces, so Start_Conversion is logged as "Start Conversion".
-        WriteConversionLog(0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty,
-                           "Begin conversion", ConversionSections.Conversion.ToString(),
-                           EventType.Start_Conversion.ToString().Replace("_", " "))
+        ' From here on the cursor, form state, log file and connections are reset in the Finally
+        ' below, also when a section throws.
+        Me.Cursor = Cursors.WaitCursor
+        SetFormState(False)
+        Try
+            ' DocID 0 and empty document fields mark run-level events rather than a record.
+            ' Underscores become spaces, so Start_Conversion is logged as "Start Conversion".
+            WriteConversionLog(0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty,
+                               "Begin conversion", ConversionSections.Conversion.ToString(),
+                               EventType.Start_Conversion.ToString().Replace("_", " "))
 
-        WriteLogEntry("Begin conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+            WriteLogEntry("Begin conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
 
-        ' Checked means a SQL Server source read through OLE DB. Otherwise the text files in
-        ' sSourceFiles are read through ODBC.
-        If radDb.Checked Then
-            dataSourceConn = oleConn
-            sDBUser = Replace(Replace(
-                "Provider=SQLOLEDB.1;Persist Security Info=False;Integrated Security=SSPI;Initial " &
-                "Catalog=[database];Data Source=[server];", "[database]", sSourceDatabaseUser), "[server]",
-                              sSourceServerName)
+            ' Checked means a SQL Server source read through OLE DB. Otherwise the text files in
+            ' sSourceFiles are read through ODBC.
+            If radDb.Checked Then
+                dataSourceConn = oleConn
+                sDBUser = Replace(Replace(
+                    "Provider=SQLOLEDB.1;Persist Security Info=False;Integrated Security=SSPI;Initial " &
+                    "Catalog=[database];Data Source=[server];", "[database]", sSourceDatabaseUser), "[server]",
+                                  sSourceServerName)
 
-            'set up database connections
-            oleConn.ConnectionString = sDBUser
-            oleConn.Open()
-        Else
-            dataSourceConn = sourceConn
-            sourceConn.ConnectionString = "Driver={Microsoft Text-Treiber (*.txt; *.csv)};dbq=" & sSourceFiles
-            sourceConn.Open()
-        End If
+                'set up database connections
+                oleConn.ConnectionString = sDBUser
+                oleConn.Open()
+            Else
+                dataSourceConn = sourceConn
+                sourceConn.ConnectionString = "Driver={Microsoft Text-Treiber (*.txt; *.csv)};dbq=" & sSourceFiles
+                sourceConn.Open()
+            End If
 
-        ' Sections run in this order whichever boxes are checked. Subdivisions and customers are
-        ' logged under the Lookups section, and all four legal passes under Legals.
-        If chkInst.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Instruments",
-                               ConversionSections.Instruments.ToString(),
-                               EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting instruments [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
-            ConvertInstruments(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Instruments",
-                               ConversionSections.Instruments.ToString(),
-                               EventType.End_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting instruments...")
-        End If
+            ' Sections run in this order whichever boxes are checked. Subdivisions and customers are
+            ' logged under the Lookups section, and all four legal passes under Legals.
+            If chkInst.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Instruments",
+                                   ConversionSections.Instruments.ToString(),
+                                   EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting instruments [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+                ConvertInstruments(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Instruments",
+                                   ConversionSections.Instruments.ToString(),
+                                   EventType.End_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting instruments...")
+            End If
 
-        If chkSubdiv.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Subdivisions", ConversionSections.Lookups.ToString(),
-                               EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting subdivisions...")
-            ConvertSubdivisions(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Subdivisions", ConversionSections.Lookups.ToString(),
-                               EventType.End_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting subdivisions...")
-        End If
+            If chkSubdiv.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Subdivisions", ConversionSections.Lookups.ToString(),
+                                   EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting subdivisions...")
+                ConvertSubdivisions(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Subdivisions", ConversionSections.Lookups.ToString(),
+                                   EventType.End_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting subdivisions...")
+            End If
 
-        If chkCust.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Customers", ConversionSections.Lookups.ToString(),
-                               EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting Customers...")
-            ConvertCustomers(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Customers", ConversionSections.Lookups.ToString(),
-                               EventType.End_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting Customers...")
-        End If
+            If chkCust.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Customers", ConversionSections.Lookups.ToString(),
+                                   EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting Customers...")
+                ConvertCustomers(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Customers", ConversionSections.Lookups.ToString(),
+                                   EventType.End_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting Customers...")
+            End If
 
-        If chkDocs.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Documents", ConversionSections.Documents.ToString(),
-                               EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting documents [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
-            ConvertDocuments(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Documents", ConversionSections.Documents.ToString(),
-                               EventType.End_Section.ToString().Replace("_", " "))
-        End If
+            If chkDocs.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Documents", ConversionSections.Documents.ToString(),
+                                   EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting documents [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+                ConvertDocuments(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Documents", ConversionSections.Documents.ToString(),
+                                   EventType.End_Section.ToString().Replace("_", " "))
+            End If
 
-        If chkNames.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Parties", ConversionSections.Parties.ToString(),
-                               EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting parties [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
-            ConvertParties(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Parties", ConversionSections.Parties.ToString(),
-                               EventType.End_Section.ToString().Replace("_", " "))
-        End If
+            If chkNames.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Parties", ConversionSections.Parties.ToString(),
+                                   EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting parties [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+                ConvertParties(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Parties", ConversionSections.Parties.ToString(),
+                                   EventType.End_Section.ToString().Replace("_", " "))
+            End If
 
-        If chkSubDivLegal.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting SubDivision Legals", ConversionSections.Legals.ToString(), EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting SubDivision Legals [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
-            ConvertSubDivisionLegals(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished SubDivision Legals", ConversionSections.Legals.ToString(), EventType.End_Section.ToString().Replace("_", " "))
-        End If
+            If chkSubDivLegal.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting SubDivision Legals", ConversionSections.Legals.ToString(), EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting SubDivision Legals [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+                ConvertSubDivisionLegals(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished SubDivision Legals", ConversionSections.Legals.ToString(), EventType.End_Section.ToString().Replace("_", " "))
+            End If
 
-        If chkTownshipLegal.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Township Legals", ConversionSections.Legals.ToString(), EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting Township Legals [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
-            ConvertTownshipLegals(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Township Legals", ConversionSections.Legals.ToString(), EventType.End_Section.ToString().Replace("_", " "))
-        End If
+            If chkTownshipLegal.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Township Legals", ConversionSections.Legals.ToString(), EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting Township Legals [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+                ConvertTownshipLegals(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Township Legals", ConversionSections.Legals.ToString(), EventType.End_Section.ToString().Replace("_", " "))
+            End If
 
-        If chkLegalRemarks.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Legal Remarks", ConversionSections.Legals.ToString(),
-            EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting Legal Remarks [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
-            ConvertLegalRemarks(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Legal Remarks", ConversionSections.Legals.ToString(), EventType.End_Section.ToString().Replace("_", " "))
-        End If
+            If chkLegalRemarks.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Legal Remarks", ConversionSections.Legals.ToString(),
+                EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting Legal Remarks [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+                ConvertLegalRemarks(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Legal Remarks", ConversionSections.Legals.ToString(), EventType.End_Section.ToString().Replace("_", " "))
+            End If
 
-        If chkPropLegal.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Property Legals", ConversionSections.Legals.ToString(), EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting Property Legals [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
-            ConvertPropertyLegals(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Property Legals", ConversionSections.Legals.ToString(), EventType.End_Section.ToString().Replace("_", " "))
-        End If
+            If chkPropLegal.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Property Legals", ConversionSections.Legals.ToString(), EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting Property Legals [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+                ConvertPropertyLegals(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Property Legals", ConversionSections.Legals.ToString(), EventType.End_Section.ToString().Replace("_", " "))
+            End If
 
-        If chkRelated.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Related Docs", ConversionSections.Related.ToString(),
-                                EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting Related Docs [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
-            ConvertRelatedDocs(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Related Docs", ConversionSections.Related.ToString(),
-                                EventType.End_Section.ToString().Replace("_", " "))
-        End If
+            If chkRelated.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Related Docs", ConversionSections.Related.ToString(),
+                                    EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting Related Docs [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+                ConvertRelatedDocs(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Related Docs", ConversionSections.Related.ToString(),
+                                    EventType.End_Section.ToString().Replace("_", " "))
+            End If
 
-        If chkImages.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Images", ConversionSections.Images.ToString(),
-                               EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting Images [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
-            ConvertImages(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Converting Images", ConversionSections.Images.ToString(),
-                               EventType.End_Section.ToString().Replace("_", " "))
-        End If
+            If chkImages.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Images", ConversionSections.Images.ToString(),
+                                   EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting Images [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+                ConvertImages(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Converting Images", ConversionSections.Images.ToString(),
+                                   EventType.End_Section.ToString().Replace("_", " "))
+            End If
 
-        If chkFixImages.Checked Then
-            WriteConversionLog(0, "", "", "", "", "", "Converting Missing Images", ConversionSections.Images.ToString(),
-                               EventType.Start_Section.ToString().Replace("_", " "))
-            WriteLogEntry("Converting Missing Images [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
-            FixMissingImages(dataSourceConn, destinationSqlConnection)
-            WriteConversionLog(0, "", "", "", "", "", "Finished Converting Missing Images", ConversionSections.Images.ToString(), EventType.End_Section.ToString().Replace("_", " "))
-        End If
+            If chkFixImages.Checked Then
+                WriteConversionLog(0, "", "", "", "", "", "Converting Missing Images", ConversionSections.Images.ToString(),
+                                   EventType.Start_Section.ToString().Replace("_", " "))
+                WriteLogEntry("Converting Missing Images [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+                FixMissingImages(dataSourceConn, destinationSqlConnection)
+                WriteConversionLog(0, "", "", "", "", "", "Finished Converting Missing Images", ConversionSections.Images.ToString(), EventType.End_Section.ToString().Replace("_", " "))
+            End If
 
-        WriteConversionLog(0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, "End conversion",
-                           ConversionSections.Conversion.ToString(), EventType.End_Conversion.ToString().Replace("_", " "))
-        WriteLogEntry("End conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]" & vbNewLine & vbNewLine)
+            WriteConversionLog(0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, "End conversion",
+                               ConversionSections.Conversion.ToString(), EventType.End_Conversion.ToString().Replace("_", " "))
+            WriteLogEntry("End conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]" & vbNewLine & vbNewLine)
 
 
-        ' Closing the writer also closes mLogFileFileStream, so no separate close of the file
-        ' stream is needed.
-        mLogFileStreamWriter.Flush()
-        mLogFileStreamWriter.Close()
+            mWarning = CheckBoxCancel.Checked OrElse ConversionLogProvider.WarningCount > 0
 
-        mWarning = CheckBoxCancel.Checked OrElse ConversionLogProvider.WarningCount > 0
+            Dim thumbStatus As Status = New Status(0)
+            thumbStatus.UpdateMessage("Conversion complete!", True)
+        Finally
+            ' Closing the writer also closes mLogFileFileStream, so no separate close of the file
+            ' stream is needed.
+            mLogFileStreamWriter.Flush()
+            mLogFileStreamWriter.Close()
 
-        Dim thumbStatus As Status = New Status(0)
-        thumbStatus.UpdateMessage("Conversion complete!", True)
+            Me.Cursor = Cursors.Default
+            SetFormState(True)
 
-        Me.Cursor = Cursors.Default
-        SetFormState(True)
-
-        If Not IsNothing(oleConn) Then
-        End If
-        If Not IsNothing(sourceConn) Then
-            sourceConn.Close()
-            sourceConn.Dispose()
-        End If
-        ' The destination is closed last because every section and the log table writes use it.
-        destinationSqlConnection.Close()
-        destinationSqlConnection.Dispose()
+            If Not IsNothing(oleConn) Then
+                oleConn.Close()
+                oleConn.Dispose()
+            End If
+            If Not IsNothing(sourceConn) Then
+                sourceConn.Close()
+                sourceConn.Dispose()
+            End If
+            ' The destination is closed last because every section and the log table writes use it.
+            destinationSqlConnection.Close()
+            destinationSqlConnection.Dispose()
+        End Try
     End Sub
 
     ''' <summary>

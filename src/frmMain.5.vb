@@ -90,12 +90,14 @@ Partial Public Class frmMain
         ' The wait cursor is set only after Open succeeds, so a connection that cannot be opened
         ' never shows it.
         Cursor = Cursors.WaitCursor
-        DoDocCountsReport(con, strLogFolder)
+        Try
+            DoDocCountsReport(con, strLogFolder)
+        Finally
+            Cursor = Cursors.Default
 
-        Cursor = Cursors.Default
-
-        con.Close()
-        con.Dispose()
+            con.Close()
+            con.Dispose()
+        End Try
     End Sub
 
     Public Sub CreateMarriageLicenseReport()
@@ -115,12 +117,14 @@ Partial Public Class frmMain
         con.Open()
 
         Cursor = Cursors.WaitCursor
-        DoMarriageLicenseBalanceReport(con, strLogFolder)
+        Try
+            DoMarriageLicenseBalanceReport(con, strLogFolder)
+        Finally
+            Cursor = Cursors.Default
 
-        Cursor = Cursors.Default
-
-        con.Close()
-        con.Dispose()
+            con.Close()
+            con.Dispose()
+        End Try
     End Sub
 
     Public Sub CreateTitlesReport()
@@ -140,12 +144,14 @@ Partial Public Class frmMain
         con.Open()
 
         Cursor = Cursors.WaitCursor
-        DoTitlesBalancingReport(con, strLogFolder)
+        Try
+            DoTitlesBalancingReport(con, strLogFolder)
+        Finally
+            Cursor = Cursors.Default
 
-        Cursor = Cursors.Default
-
-        con.Close()
-        con.Dispose()
+            con.Close()
+            con.Dispose()
+        End Try
     End Sub
 
     Public Sub CreateConversionReport()
@@ -169,12 +175,14 @@ Partial Public Class frmMain
         ' the other reports do not.
         Dim status As New Status(0)
 
-        DoConversionReport(con, strLogFolder, status)
+        Try
+            DoConversionReport(con, strLogFolder, status)
+        Finally
+            Cursor = Cursors.Default
 
-        Cursor = Cursors.Default
-
-        con.Close()
-        con.Dispose()
+            con.Close()
+            con.Dispose()
+        End Try
     End Sub
 
     Public Sub FindDocsWithoutImages()
@@ -318,6 +326,7 @@ Partial Public Class frmMain
         ofrm.DatabaseName = txtDestDatabase.Text
         ofrm.con = SharedConnection
         ofrm.ShowDialog()
+        ofrm.Dispose()
 
     End Sub
 

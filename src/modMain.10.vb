@@ -30,7 +30,7 @@ Partial Module modMain
             Dim validMarriagePartyData As New MarriagePartiesValidator()
 
             validMarriagePartyData.setLicenseID(licenseId)
-            validMarriagePartyData.setType(MarriagePartiesValidator.Type.Bride)
+            validMarriagePartyData.setType(MarriagePartiesValidator.Type.Groom)
 
             ' Each setter receives the log list and template so it can add its own entries for
             ' this record.

@@ -47,6 +47,7 @@ Partial Module modMain
             statusBar.incrementCount()
             ProcessSubdivisions(drSD, sqlDestConnection, statusBar)
         End While
+        drSD.Close()
 
         sqlDestCommand.Dispose()
         oleSrcCommand.Dispose()
@@ -89,7 +90,7 @@ Partial Module modMain
         Catch ex As Exception
             WriteConversionLog(0, String.Empty, String.Empty, String.Empty, _
                              ex.Message, If(ex.InnerException IsNot Nothing, ex.InnerException.ToString, String.Empty), "Exception occurred writing subdivision", _
-                             ConversionSections.Customers.ToString, EventType.Exception.ToString)
+                             ConversionSections.Subdivisions.ToString, EventType.Exception.ToString)
         End Try
     End Sub
 
@@ -132,6 +133,7 @@ Partial Module modMain
                 statusBar.incrementCount()
                 ProcessCustomers(drSD, sqlDestConnection, statusBar, customerLogs)
             End While
+            drSD.Close()
 
         End If
 
@@ -171,7 +173,7 @@ Partial Module modMain
             ' One pass turns each pair of spaces into one, so that a double space does not leave
             ' an empty token that throws off the token count.
             city = city.Replace("  ", " ")
-            Dim streetArray As String() = city.Split(" "c)
+            Dim streetArray As String() = city.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
             ' Splits "City State Zip" on single spaces. The last token counts as a zip when it is
             ' numeric or holds a hyphen, so "Springfield IL 62701" and "Springfield IL 62701-1234"
             ' both give city, state and zip. Four or five tokens mean a two- or three-word city,

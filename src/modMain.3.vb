@@ -32,7 +32,8 @@ Partial Module modMain
                 Dim documentNumberDecimal As Decimal = GlobalMethods.GetDataFieldAsDecimal(dataReader, sDocNumberField, logsList, validatorLog)
                 documentNumber = documentNumberDecimal.ToString()
 
-                If String.IsNullOrEmpty(documentNumber) Then
+                ' An empty or unreadable number reads as 0.
+                If documentNumberDecimal = 0 Then
                     'Use Backup Document Number
                     documentNumber = GlobalMethods.GetDataField(dataReader, sBackupDocNumberField)
                 End If
@@ -63,10 +64,9 @@ Partial Module modMain
             'Retrieve instrument code
             Dim documentCodeDecimal As Decimal = GlobalMethods.GetDataFieldAsDecimal(dataReader, docInstCodeField, logsList, validatorLog)
             sCountyID = ""
-            ' Dictionary.Item throws KeyNotFoundException for a code that has no entry, and the
-            ' outer Catch handles it. The empty check below only covers codes that are mapped to
-            ' an empty or null value.
-            sCountyID = instMap.Item(documentCodeDecimal)
+            ' A code that has no entry leaves sCountyID Nothing, the same as a code mapped to an
+            ' empty or null value.
+            instMap.TryGetValue(documentCodeDecimal, sCountyID)
 
 
             ' Unmapped instruments are filed under the CONVERSION instrument instead of being
@@ -377,6 +377,11 @@ Partial Module modMain
             ' as they were set.
             GlobalMethods.WriteConversionLog(0, validatorLog.DocNumber, sCountyName, sCountyID, ex.Message, If(ex.InnerException IsNot Nothing, ex.InnerException.ToString, String.Empty), "Exception occurred creating document record", GlobalMethods.ConversionSections.Documents.ToString, GlobalMethods.EventType.Exception.ToString)
         End Try
+        ' Logs still pending after an exception are stored with this record, not the next one.
+        If logsList.Any Then
+            ConversionLogProvider.StoreConversionLogs(logsList)
+            logsList.Clear()
+        End If
 
     End Sub
 

@@ -304,8 +304,8 @@ Partial Module modMain
                 End If
 
                 Dim highLotText As Decimal = GetDataFieldAsDecimal(dataReader, legalHighLotField, logsList, logEntry)
-                ' A missing high lot turns the range into the single low lot.
-                If highLotText = 0 Then
+                ' A missing high lot, or a zero low lot, turns the range into the single low lot.
+                If highLotText = 0 OrElse lowLot = 0 Then
                     highLot = lowLot
                 Else
                     highLot = Convert.ToInt32(highLotText)

@@ -97,6 +97,9 @@ Partial Module modMain
         Catch ex As Exception
             ConversionLogWriter.LogException(masterDocID, masterDocNumber, GlobalMethods.ConversionSections.Legals, "Exception occurred while writing legal record", ex, GlobalMethods.EventType.Exception)
         End Try
+        If convLogList.Any Then
+            ConversionLogProvider.StoreConversionLogs(convLogList)
+        End If
     End Sub
 
     ''' <summary>

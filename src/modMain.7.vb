@@ -49,7 +49,8 @@ Partial Module modMain
             marriageDocVal.setDocNumber(licenseNumber)
             docNum = licenseNumber
             status.UpdateStatus("Converting Marriage License" & licenseNumber, False)
-            pValidator.setRecordedDate(GetDataFieldAsDate(dataReader, marriageRecordedDateField, logsList, log), logsList, log)
+            Dim recordedDate As Date = GetDataFieldAsDate(dataReader, marriageRecordedDateField, logsList, log)
+            pValidator.setRecordedDate(recordedDate, logsList, log)
             marriageDocVal.setRecordingDateTime(GetDataFieldAsDateTime(dataReader, marriageRecordedDateField, logsList, log), DEFAULT_DATE_TIME, logsList, log)
 
             Dim depID1 = GetDepartmentID(sqlDestConnection, MARRIAGE_DEPT_NAME)
@@ -129,9 +130,11 @@ Partial Module modMain
                 logsList.Clear()
             End If
 
-            ' The returned validator replaces the one built above, and the license is validated
-            ' from it.
+            ' The returned validator replaces the one built above and takes over its recorded date
+            ' (already logged) and recorded document; the license is validated from it.
             pValidator = ProcessMainMarriageValidator(dataReader, docID, sqlDestConnection, log, logsList)
+            pValidator.setRecordedDate(recordedDate, Nothing, log)
+            pValidator.setRecordedDocID(docID)
 
             Dim marriageLicns As New ConversionStorage.Domain.MarriageLicense
             marriageLicns = pValidator.Validate()
@@ -151,7 +154,7 @@ Partial Module modMain
         Catch ex As Exception
             ' Any failure abandons the rest of this record. The log keeps the document ID reached
             ' so far, which is 0 if it fails before the document is found or inserted.
-            Dim lg As New ConversionLog With {.DocID = docID, .DocNumber = docNum, .OriginalValue = String.Empty, .NewValue = String.Empty, .Exception = ex.Message, .InnerException = String.Empty, .Comment = "Exception occurred writing marriage license record", .ConversionSection = ConversionSections.Parties.ToString, .Type = EventType.Exception.ToString}
+            Dim lg As New ConversionLog With {.DocID = docID, .DocNumber = docNum, .OriginalValue = String.Empty, .NewValue = String.Empty, .Exception = ex.Message, .InnerException = String.Empty, .Comment = "Exception occurred writing marriage license record", .ConversionSection = ConversionSections.Marriage.ToString, .Type = EventType.Exception.ToString}
             logsList.Add(lg)
         End Try
 

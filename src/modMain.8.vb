@@ -16,7 +16,7 @@ Partial Module modMain
         Dim marriageValidaor As New MarriageLicensesValidator
         marriageValidaor.setDocID(iDocID)
 
-        marriageValidaor.setLicenseNumber(GetDataField(dataReader, marriageLicenseNumberField))
+        marriageValidaor.setLicenseNumber(Cleaner.cleanText(GetDataField(dataReader, marriageLicenseNumberField), logsList, logTemplate))
         ' Setters given sqlDestConnection also use the destination database.
         marriageValidaor.setRecordedBy(GetDataFieldAsInteger(dataReader, marriageRecordedByField, logsList, logTemplate), sqlDestConnection, logsList, logTemplate)
         marriageValidaor.setRecordedByTitle(GetDataField(dataReader, marriageRecordedByTitleField), logsList, logTemplate)

@@ -150,6 +150,12 @@ Public Class JobTests
                  AddHandler main.lblStatus.TextChanged, Sub() main.CheckBoxCancel.Checked = main.CheckBoxCancel.Checked OrElse main.lblStatus.Text.StartsWith("Converting Instruments")
                  Assert.Equal({"Process Canceled"}, ConvertWith(main, main.chkInst))
                  Assert.Equal("3", Query("J08", "SELECT COUNT(*) FROM Instruments"))
+
+                 ' A section that throws still closes the text log and gives the form back.
+                 main.txtSrcData.Text = NewCatalog("J08-empty")
+                 Assert.ThrowsAny(Of Exception)(Sub() ConvertWith(main, main.chkInst))
+                 Assert.Contains("Converting instruments", File.ReadAllText(Path.Combine(main.txtLogFolder.Text, "ConversionLog.txt")))
+                 Assert.True(main.btnConvert.Enabled AndAlso main.MenuStrip1.Enabled)
              End Sub)
     End Sub
 
@@ -188,10 +194,10 @@ Public Class JobTests
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J12"))
                  ConvertWith(main, main.chkInst, main.chkDocs)
-                 Assert.Equal("2020001,WAR-DEED,101,15,2020001|2020002,MTG,101,16,2020002|2020004,REL,,,2020004",
+                 Assert.Equal("2020001,WAR-DEED,101,15,2020001|2020002,MTG,101,16,2020002|2020004,REL,,,2020004|2020006,CONVERSION,,,2020006",
                               Query("J12", "SELECT d.DocNumber, i.Code, di.Book, di.Page, k.DocumentID FROM Documents d JOIN DocumentInstruments di ON di.DocumentId = d.ID
                                             JOIN Instruments i ON i.ID = di.InstrumentId JOIN ConversionKey k ON k.DocID = d.ID ORDER BY d.ID"))
-                 Assert.Equal("1|2|3", Query("J12", "SELECT DocID FROM EventLogs ORDER BY DocID"))
+                 Assert.Equal("1|2|3|4", Query("J12", "SELECT DocID FROM EventLogs ORDER BY DocID"))
                  Assert.Equal("2020001,CO000001,17.5,17.5,17.5|2020004,CO000002,7,7,7",
                               Query("J12", "SELECT d.DocNumber, r.ReceiptNumber, CAST(r.Amount AS float), CAST(ri.Amount AS float), CAST(t.Amount AS float) FROM Documents d
                                             JOIN Receipts r ON r.ID = d.ReceiptID JOIN ReceiptItems ri ON ri.DocID = d.ID AND ri.ReceiptID = r.ID JOIN Transactions t ON t.DocID = d.ID AND t.ReceiptID = r.ID ORDER BY d.ID"))
@@ -208,7 +214,7 @@ Public Class JobTests
                  main.chkInst.Checked = False
                  main.radUpdateDocs.Checked = True
                  ConvertWith(main, main.chkDocs)
-                 Assert.Equal("3", Query("J13", "SELECT COUNT(*) FROM Documents"))
+                 Assert.Equal("4", Query("J13", "SELECT COUNT(*) FROM Documents"))
                  Assert.Equal("9,20", Query("J13", "SELECT d.Pages, di.Page FROM Documents d JOIN DocumentInstruments di ON di.DocumentId = d.ID WHERE d.DocNumber = @p0", "2020001"))
                  Assert.Equal("2020009", Query("J13", "SELECT DocNumber FROM ConversionLog WHERE Comment = @p0", "Unable to find document docId to do update"))
              End Sub)
@@ -237,9 +243,10 @@ Public Class JobTests
     <Fact>
     Public Sub J16_ConvertTownshipLegalsOnlyRowsWithAValue()
         OnUi(Sub()
-                 Dim main = OpenMain(NewDestination("J16"))
+                 Dim main = OpenMain(NewDestination("J16"), NewCatalog("J16-legacy", "stubs/SqlServer/Legacy.sql", "INSERT INTO [TOWNBROW] VALUES (2020004, 'T9', '', '', '', '', '', '', '', '', '')"))
                  ConvertWith(main, main.chkInst, main.chkDocs, main.chkTownshipLegal)
-                 Assert.Equal("1,12N,5W,14,T1,NESWNW,Farm parcel,1", Query("J16", "SELECT DocID, Twp, Rge, Sec, Custom1, Legal, Notes, LegalSort FROM Legals"))
+                 Assert.Equal("1,12N,5W,14,T1,NESWNW,Farm parcel,1|3,,,,,,,1", Query("J16", "SELECT DocID, Twp, Rge, Sec, Custom1, Legal, Notes, LegalSort FROM Legals ORDER BY ID"))
+                 Assert.Equal("3,2020004,Legals", Query("J16", "SELECT DocID, DocNumber, ConversionSection FROM ConversionLog WHERE Type = @p0", "Invalid Township"))
              End Sub)
     End Sub
 
@@ -257,7 +264,7 @@ Public Class JobTests
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J18"))
                  ConvertWith(main, main.chkInst, main.chkDocs, main.chkPropLegal)
-                 Assert.Equal("Lot split|123 ELM STREET|", Query("J18", "SELECT Notes FROM Documents ORDER BY ID"))
+                 Assert.Equal("Lot split|123 ELM STREET||", Query("J18", "SELECT Notes FROM Documents ORDER BY ID"))
              End Sub)
     End Sub
 
@@ -285,7 +292,7 @@ Public Class JobTests
                  Using page As Drawing.Image = Drawing.Image.FromFile(Path.Combine(main.txtDestImages.Text, "1", "2020001-0002.tif"))
                      Assert.Equal(1, page.GetFrameCount(Drawing.Imaging.FrameDimension.Page))
                  End Using
-                 Assert.Equal("2020004", Query("J20", "SELECT DocNumber FROM ConversionLog WHERE Type = @p0", "Missing Image"))
+                 Assert.Equal("2020004|2020006", Query("J20", "SELECT DocNumber FROM ConversionLog WHERE Type = @p0 ORDER BY LogId", "Missing Image"))
 
                  ConvertWith(main)
                  Assert.Equal("3", Query("J20", "SELECT COUNT(*) FROM Images"))
@@ -313,7 +320,7 @@ Public Class JobTests
                  main.chkDocs.Checked = False
                  ConvertWith(main, main.chkFixImages)
                  Assert.Equal("2,2020002-0001.tif,1", Query("J21", "SELECT DocID, FileName, PageNumber FROM Images"))
-                 Assert.Equal("2020001|2020004", Query("J21", "SELECT DocNumber FROM ConversionLog WHERE Type = @p0 ORDER BY LogId", "Missing Image"))
+                 Assert.Equal("2020001|2020004|2020006", Query("J21", "SELECT DocNumber FROM ConversionLog WHERE Type = @p0 ORDER BY LogId", "Missing Image"))
              End Sub)
     End Sub
 

@@ -4,8 +4,8 @@ Imports ConversionStorage.Domain
 
 ''' <summary>
 ''' One conversion, through the window, of the sample legacy catalog with the rows the rules below
-''' turn on: an empty instrument mapping, record times, city texts, a lot range without lots and
-''' related-document texts.
+''' turn on: an empty instrument mapping, record times, a row that logs and then fails, a row
+''' without a number, city texts, a lot range without lots and related-document texts.
 ''' </summary>
 Public Class RulesConversion
     Public Const Destination As String = "Rules"
@@ -17,6 +17,8 @@ Public Class RulesConversion
                       INSERT INTO [DOC_TRAN] ([DOC_NUMB], [DOC_TYPE], [REC_DATE], [REC_TIME]) VALUES (2020010, 5, '2020-03-02', 530);
                       INSERT INTO [DOC_TRAN] ([DOC_NUMB], [DOC_TYPE], [REC_DATE], [REC_TIME]) VALUES (2020011, 1, '2020-03-03', 45);
                       INSERT INTO [DOC_TRAN] ([DOC_NUMB], [DOC_TYPE], [REC_DATE], [REC_TIME]) VALUES (2020012, 1, '2020-03-04', 1200);
+                      INSERT INTO [DOC_TRAN] ([DOC_NUMB], [DOC_TYPE], [REC_DATE], [DELIVER_TO], [DOC_BOOK]) VALUES (2020013, 1, '2020-03-03', '" & New String("R"c, 51) & "', '0103');
+                      INSERT INTO [DOC_TRAN] ([DOC_TYPE], [REC_DATE]) VALUES (1, '2020-03-05');
                       INSERT INTO [CUST] VALUES ('C300', 'Salt Lake Title', '', '', 'SALT LAKE CITY UT 84101');
                       INSERT INTO [CUST] VALUES ('C400', 'Springfield Abstract', '', '', 'SPRINGFIELD IL 62701-1234');
                       INSERT INTO [CUST] VALUES ('C500', 'Des Moines Agent', '', '', 'DES  MOINES IA 50309');
@@ -42,12 +44,16 @@ Public Class ConversionRuleTests
     Public Sub New(conversion As RulesConversion)
     End Sub
 
-    <Theory>
-    <InlineData("2020005", "Book have(has) leading zeroes")>
-    <InlineData("2020006", "'9'")>
-    Public Sub DocumentWithLeadingZeroBookOrUnknownInstrumentIsLoggedNotStored(docNumber As String, reason As String)
-        Assert.Equal("0", Query(Rules, "SELECT COUNT(*) FROM Documents WHERE DocNumber = @p0", docNumber))
-        Assert.Contains(reason, Query(Rules, "SELECT Exception FROM ConversionLog WHERE DocNumber = @p0 AND Comment = @p1", docNumber, "Exception occurred creating document record"))
+    <Fact>
+    Public Sub DocumentWithLeadingZeroBookIsLoggedNotStoredAndKeepsItsOwnLogs()
+        Assert.Equal("0", Query(Rules, "SELECT COUNT(*) FROM Documents WHERE DocNumber IN (@p0, @p1)", "2020005", "2020013"))
+        Assert.Contains("Book have(has) leading zeroes", Query(Rules, "SELECT Exception FROM ConversionLog WHERE DocNumber = @p0 AND Comment = @p1", "2020005", "Exception occurred creating document record"))
+        Assert.Equal("0", Query(Rules, "SELECT DocID FROM ConversionLog WHERE DocNumber = @p0 AND Type = @p1", "2020013", "Truncation"))
+    End Sub
+
+    <Fact>
+    Public Sub DocumentWithoutNumberIsStoredAsUnknown()
+        Assert.Equal("Unknown", Query(Rules, "SELECT DocNumber FROM Documents WHERE DocNumber IN (@p0, @p1)", "0", "Unknown"))
     End Sub
 
     <Fact>

@@ -116,7 +116,9 @@ CREATE TABLE Documents (
     [Paid] decimal(18,2),
     [ExpirationDate] datetime,
     [MortgageAmount] decimal(18,2),
-    [eRecorded] bit
+    [eRecorded] bit,
+    [Exempt] bit,
+    [Charged] bit
 );
 GO
 

@@ -72,38 +72,44 @@ Public Class TIFFUtility
 
                 ' save each page of the current tiff image
                 ' set the counter NOT at 0 but at +1 to get a 4-digit sequence number with leading zeros
-                For i = 1 To tiffImageCount
-                    'set the output file name for this frame
-                    currentPage = docNumber & "-" & i.ToString.PadLeft(4, "0"c) & ".tif"
-                    ' Select the active frame in the image 
-                    tiffImage.SelectActiveFrame(FrameDimension.Page, i - 1)
+                Try
+                    For i = 1 To tiffImageCount
+                        'set the output file name for this frame
+                        currentPage = docNumber & "-" & i.ToString.PadLeft(4, "0"c) & ".tif"
+                        ' Select the active frame in the image 
+                        tiffImage.SelectActiveFrame(FrameDimension.Page, i - 1)
 
+                        ' The handler gets its own variable, so a bitmap it puts in place of the
+                        ' page is saved and disposed while tiffImage keeps every frame.
+                        Dim annotatedImage As Bitmap = tiffImage
+                        ' handle annotations if present (remember image is passed by reference)
+                        If annHandler IsNot Nothing Then
+                            ' The handler runs on the frame just selected, so any drawing applies to
+                            ' this page only as far as the saved output is concerned.
+                            annHandler.Invoke(annotatedImage, docNumber, i)
+                        End If
 
-                    ' handle annotations if present (remember image is passed by reference)
-                    If annHandler IsNot Nothing Then
-                        ' The handler runs on the frame just selected, so any drawing applies to
-                        ' this page only as far as the saved output is concerned.
-                        annHandler.Invoke(tiffImage, docNumber, i)
-                    End If
+                        ' Save the selected frame  as a TIFF
+                        ' A copy holds the selected frame alone (libgdiplus saves every frame of tiffImage), and the
+                        ' full path maps the backslash for libgdiplus, which opens the file itself (MONO_IOMAP).
+                        Using pageImage As New Bitmap(annotatedImage)
+                            pageImage.Save(Path.GetFullPath(destinationPath & currentPage), tiffCodecInfo, tiffEncoderParams)
+                        End Using
+                        If annotatedImage IsNot tiffImage Then annotatedImage.Dispose()
 
-                    ' Save the selected frame  as a TIFF
-                    ' A copy holds the selected frame alone (libgdiplus saves every frame of tiffImage), and the
-                    ' full path maps the backslash for libgdiplus, which opens the file itself (MONO_IOMAP).
-                    Using pageImage As New Bitmap(tiffImage)
-                        pageImage.Save(Path.GetFullPath(destinationPath & currentPage), tiffCodecInfo, tiffEncoderParams)
-                    End Using
-
-                Next
-                ' Dispose of the image object 
-                tiffImage.Dispose()
+                    Next
+                Finally
+                    ' Dispose of the image object, also when a save throws, so the source file is released
+                    tiffImage.Dispose()
+                End Try
             End If
         End If
 
     End Sub
 
     ''' <summary>
-    ''' Unlike the overload above, names join docNumber and page with an underscore, as in
-    ''' 12_0001.tif, and no annotation handler runs.
+    ''' Unlike the overload above, names join docNumber and page with an underscore and count
+    ''' from startPage, as in 12_0001.tif for start page 1, and no annotation handler runs.
     ''' </summary>
     Public Sub SplitMultiPageTiff(multiPageFile As String, ByVal docNumber As String, startPage As Integer, destinationPath As String)
         Dim tiffImage As Bitmap = Nothing
@@ -147,21 +153,24 @@ Public Class TIFFUtility
 
                 ' save each page of the current tiff image
                 ' set the counter NOT at 0 but at +1 to get a 4-digit sequence number with leading zeros
-                For i = 1 To tiffImageCount
-                    'set the output file name for this frame
-                    currentPage = docNumber & "_" & i.ToString.PadLeft(4, "0"c) & ".tif"
-                    ' Select the active frame in the image 
-                    tiffImage.SelectActiveFrame(FrameDimension.Page, i - 1)
+                Try
+                    For i = 1 To tiffImageCount
+                        'set the output file name for this frame, numbered on from startPage
+                        currentPage = docNumber & "_" & (startPage + i - 1).ToString.PadLeft(4, "0"c) & ".tif"
+                        ' Select the active frame in the image 
+                        tiffImage.SelectActiveFrame(FrameDimension.Page, i - 1)
 
 
-                    ' Save the selected frame  as a TIFF
-                    Using pageImage As New Bitmap(tiffImage)
-                        pageImage.Save(Path.GetFullPath(destinationPath & currentPage), tiffCodecInfo, tiffEncoderParams)
-                    End Using
+                        ' Save the selected frame  as a TIFF
+                        Using pageImage As New Bitmap(tiffImage)
+                            pageImage.Save(Path.GetFullPath(destinationPath & currentPage), tiffCodecInfo, tiffEncoderParams)
+                        End Using
 
-                Next
-                ' Dispose of the image object 
-                tiffImage.Dispose()
+                    Next
+                Finally
+                    ' Dispose of the image object, also when a save throws, so the source file is released
+                    tiffImage.Dispose()
+                End Try
             End If
         End If
 

@@ -33,7 +33,7 @@ INSERT INTO [DOC_TRAN] VALUES (2020002, 2, '2020-01-15', 1415, '2020-01-12', 1, 
 INSERT INTO [DOC_TRAN] VALUES (2020004, 3, '2020-02-03', 0, '2020-02-01', 1, '2020-02-05', 7, 0, 0, 0, 0, '', '', '', '', 'VIRGINIA CITY', '', '', '', 0);
 -- book with a leading zero: logged, not stored
 INSERT INTO [DOC_TRAN] VALUES (2020005, 1, '2020-02-04', 1000, '2020-02-01', 1, '2020-02-05', 0, 0, 0, 0, 0, '', '', '', '', '', '', '', '0102', 3);
--- instrument type with no DOC_TYPE row: logged, not stored
+-- instrument type with no DOC_TYPE row: filed under CONVERSION
 INSERT INTO [DOC_TRAN] VALUES (2020006, 9, '2020-02-05', 1100, '2020-02-01', 1, '2020-02-05', 0, 0, 0, 0, 0, '', '', '', '', '', '', '', '', 0);
 GO
 
