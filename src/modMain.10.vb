@@ -30,7 +30,7 @@ Partial Module modMain
             Dim validMarriagePartyData As New MarriagePartiesValidator()
 
             validMarriagePartyData.setLicenseID(licenseId)
-            validMarriagePartyData.setType(MarriagePartiesValidator.Type.Groom)
+            validMarriagePartyData.setType(MarriagePartiesValidator.Type.Bride)
 
             ' Each setter receives the log list and template so it can add its own entries for
             ' this record.
@@ -56,13 +56,13 @@ Partial Module modMain
             validMarriagePartyData.setProofDescription(GetDataField(dataReader, marriageParty2ProofDescriptionField), logsList, logTemplate)
 
             validMarriagePartyData.setState(GetDataFieldAsInteger(dataReader, marriageParty2StateField, logsList, logTemplate), sqlDestConnection, logsList, logTemplate)
-            validMarriagePartyData.setEndReasonID(GetDataFieldAsInteger(dataReader, marriagePartyEndReasonIDField, logsList, logTemplate))
+            validMarriagePartyData.setEndReasonID(GetDataFieldAsInteger(dataReader, marriageParty2EndReasonIDField, logsList, logTemplate))
             validMarriagePartyData.setPOB(GetDataFieldAsInteger(dataReader, marriageParty2POBField, logsList, logTemplate), logsList, logTemplate)
-            validMarriagePartyData.setProofTypeID(GetDataFieldAsInteger(dataReader, marriagePartyProofTypeIDField, logsList, logTemplate), logsList, logTemplate)
-            validMarriagePartyData.setRaceID(GetDataFieldAsInteger(dataReader, marriagePartyRaceIDField, logsList, logTemplate))
-            validMarriagePartyData.setMarriageCount(GetDataFieldAsInteger(dataReader, marriagePartyMarriageCountField, logsList, logTemplate))
-            validMarriagePartyData.setCollege(GetDataFieldAsInteger(dataReader, marriagePartyCollegeField, logsList, logTemplate))
-            validMarriagePartyData.setEducation(GetDataFieldAsInteger(dataReader, marriagePartyEducationField, logsList, logTemplate))
+            validMarriagePartyData.setProofTypeID(GetDataFieldAsInteger(dataReader, marriageParty2ProofTypeIDField, logsList, logTemplate), logsList, logTemplate)
+            validMarriagePartyData.setRaceID(GetDataFieldAsInteger(dataReader, marriageParty2RaceIDField, logsList, logTemplate))
+            validMarriagePartyData.setMarriageCount(GetDataFieldAsInteger(dataReader, marriageParty2MarriageCountField, logsList, logTemplate))
+            validMarriagePartyData.setCollege(GetDataFieldAsInteger(dataReader, marriageParty2CollegeField, logsList, logTemplate))
+            validMarriagePartyData.setEducation(GetDataFieldAsInteger(dataReader, marriageParty2EducationField, logsList, logTemplate))
             validMarriagePartyData.setDOB(GetDataFieldAsDate(dataReader, marriageParty2DOBField, logsList, logTemplate))
             validMarriagePartyData.setDateEnded(GetDataFieldAsDate(dataReader, marriageParty2DateEndedField, logsList, logTemplate))
             validMarriagePartyData.setHasFelonyConviction(GetDataFieldAsBoolean(dataReader, MarriageParty2HasFelonyConvictionField, logsList, logTemplate))
@@ -79,7 +79,7 @@ Partial Module modMain
             ' store, so the store has to run first.
             If dataMode = "Update Records" Then
                 'try to retrieve the existing party record
-                Dim marriagePartyRec = ConversionStorage.DataController.MarriageParty.GetMarriageParty(licenseId, 1)
+                Dim marriagePartyRec = ConversionStorage.DataController.MarriageParty.GetMarriageParty(licenseId, MarriagePartiesValidator.Type.Bride)
 
                 'update the existing record
                 marriagePartyRec = GlobalMethods.UpdateExistingMarriagePartyFields(marriagePartyRec, marriagePartyData)
