@@ -23,12 +23,12 @@ Partial Module modMain
     ''' with the next row.
     ''' </summary>
     Public Function ProcessMarriageLicense(dataReader As Object, sqlDestConnection As SqlClient.SqlConnection, status As Status, logsList As List(Of ConversionLog)) As String
-        Dim pValidator As New MarriageLicensesValidator
+        Dim licenseValidator As New MarriageLicensesValidator
         Dim docID As Integer = 0
         Dim log As New ConversionLog With {.ConversionSection = ConversionSections.Marriage.ToString}
         Dim docNum = String.Empty
         Dim depID As Integer = GetDepartmentID(sqlDestConnection, MARRIAGE_DEPT_NAME)
-        Dim existingDocID As String = String.Empty
+        Dim existingDocNumber As String = String.Empty
         Dim recordLicenseID As Integer?
         Dim conversionType As String = String.Empty
         ' Any state other than Add Records checked on the form is treated as an update run.
@@ -44,17 +44,16 @@ Partial Module modMain
             ' key for the existing document and license, so it is cleaned before any of these
             ' uses.
             licenseNumber = Cleaner.cleanText(licenseNumber, logsList, log)
-            pValidator.setLicenseNumber(licenseNumber)
+            licenseValidator.setLicenseNumber(licenseNumber)
             log.DocNumber = licenseNumber
             marriageDocVal.setDocNumber(licenseNumber)
             docNum = licenseNumber
             status.UpdateStatus("Converting Marriage License" & licenseNumber, False)
             Dim recordedDate As Date = GetDataFieldAsDate(dataReader, marriageRecordedDateField, logsList, log)
-            pValidator.setRecordedDate(recordedDate, logsList, log)
+            licenseValidator.setRecordedDate(recordedDate, logsList, log)
             marriageDocVal.setRecordingDateTime(GetDataFieldAsDateTime(dataReader, marriageRecordedDateField, logsList, log), DEFAULT_DATE_TIME, logsList, log)
 
-            Dim depID1 = GetDepartmentID(sqlDestConnection, MARRIAGE_DEPT_NAME)
-            marriageDocVal.setDepartmentID(depID1)
+            marriageDocVal.setDepartmentID(GetDepartmentID(sqlDestConnection, MARRIAGE_DEPT_NAME))
             marriageDocVal.setInstrumentName(sqlDestConnection, "Marriage License", logsList, log)
             Dim hasVolume As Boolean = False 'Since there's a volume number the marriage rec is printed to a volume book. If not, the marriage rec is printed to a book.
             Dim docBook As String = GetDataField(dataReader, marriageDocBookField)
@@ -77,18 +76,18 @@ Partial Module modMain
             marriageDocVal.setReturnState(GetDataField(dataReader, marriageMailToStateField), logsList, log)
             marriageDocVal.setReturnZip(GetDataField(dataReader, marriageMailToZipField), logsList, log)
             marriageDocVal.setPages(GetDataFieldAsInteger(dataReader, marriageDocPagesField, logsList, log), logsList, log)
-            existingDocID = licenseNumber
+            existingDocNumber = licenseNumber
             Dim marrageDoc As ConversionStorage.Domain.Document
             marrageDoc = marriageDocVal.Validate(logsList)
             If conversionType = "Update Records" Then
-                status.UpdateStatus("Updating existing doc " & existingDocID, False)
+                status.UpdateStatus("Updating existing doc " & existingDocNumber, False)
                 ' A result of 0 or less means no document matched in the marriage department. The
                 ' document and instrument updates are then skipped, but the license update further
                 ' down still runs.
-                docID = GetDocID(sqlDestConnection, existingDocID, depID)
+                docID = GetDocID(sqlDestConnection, existingDocNumber, depID)
                 If docID > 0 Then
                     Dim docInstID = GetDocInstrumentID(sqlDestConnection, docID)
-                    Dim existingDoc = Documents.GetDocument(existingDocID, depID)
+                    Dim existingDoc = Documents.GetDocument(existingDocNumber, depID)
                     existingDoc = UpdateExistingDocFields(existingDoc, marrageDoc)
                     Documents.UpdateDocument(existingDoc)
                     Dim marriageDocInst As DocumentInstrument
@@ -115,11 +114,11 @@ Partial Module modMain
                     InsertEventLogs(sqlDestConnection, docID, docNum, 1, 0)
                 End If
             End If
-            Dim recordID As Boolean = False
-            If recordID Then
-                pValidator.setDocID(docID)
+            Dim useDocID As Boolean = False
+            If useDocID Then
+                licenseValidator.setDocID(docID)
             Else
-                pValidator.setRecordedDocID(docID)
+                licenseValidator.setRecordedDocID(docID)
             End If
             'Store logs genarated till this point
             If logsList.Any Then
@@ -132,12 +131,11 @@ Partial Module modMain
 
             ' The returned validator replaces the one built above and takes over its recorded date
             ' (already logged) and recorded document; the license is validated from it.
-            pValidator = ProcessMainMarriageValidator(dataReader, docID, sqlDestConnection, log, logsList)
-            pValidator.setRecordedDate(recordedDate, Nothing, log)
-            pValidator.setRecordedDocID(docID)
+            licenseValidator = ProcessMainMarriageValidator(dataReader, docID, sqlDestConnection, log, logsList)
+            licenseValidator.setRecordedDate(recordedDate, Nothing, log)
+            licenseValidator.setRecordedDocID(docID)
 
-            Dim marriageLicns As New ConversionStorage.Domain.MarriageLicense
-            marriageLicns = pValidator.Validate()
+            Dim marriageLicns As ConversionStorage.Domain.MarriageLicense = licenseValidator.Validate()
             If (conversionType = "Update Records") Then
                 Dim existingLicn = ConversionStorage.DataController.MarriageLicense.GetLicense(licenseNumber)
                 existingLicn = UpdateExistingMarriageLicenseFields(existingLicn, marriageLicns)

@@ -11,7 +11,7 @@ Partial Module modMain
 #Region "Marriage Parties procedures From Main Data"
 
     ''' <summary>
-    ''' Hands one record's parties to the bride, groom and witness steps, in that order, passing
+    ''' Hands one record's parties to the groom, bride and witness steps, in that order, passing
     ''' each the same reader, connection, log template and log list. No exception is caught here, so
     ''' a failing step skips the later ones.
     ''' </summary>
@@ -24,18 +24,18 @@ Partial Module modMain
                                                   ByVal licenseId As Integer?,
                                                   ByVal dataMode As String)
 
-        ProcessBridePartyOneData(dataReader, sqlDestConnection, iDocID, docNumToLog, logTemplate, logsList, licenseId, dataMode)
-        ProcessGroomPartyTwoData(dataReader, sqlDestConnection, iDocID, docNumToLog, logTemplate, logsList, licenseId, dataMode)
+        ProcessGroomPartyOneData(dataReader, sqlDestConnection, iDocID, docNumToLog, logTemplate, logsList, licenseId, dataMode)
+        ProcessBridePartyTwoData(dataReader, sqlDestConnection, iDocID, docNumToLog, logTemplate, logsList, licenseId, dataMode)
         ProcessWitnessData(dataReader, sqlDestConnection, iDocID, docNumToLog, logTemplate, logsList, licenseId, dataMode)
 
     End Sub
 
     ''' <summary>
-    ''' The party-one twin of processGroomPartyTwoData: reads the first party (groom type) and that
+    ''' The party-one twin of ProcessBridePartyTwoData: reads the first party (groom type) and that
     ''' party's father and mother through the marriageParty… fields, then inserts or, with dataMode
     ''' "Update Records", updates them. Errors are added to logsList and are never rethrown.
     ''' </summary>
-    Public Sub ProcessBridePartyOneData(ByVal dataReader As Object,
+    Public Sub ProcessGroomPartyOneData(ByVal dataReader As Object,
                                         ByVal sqlDestConnection As SqlConnection,
                                         ByVal iDocID As Integer,
                                         ByVal docNumToLog As String,
@@ -45,26 +45,26 @@ Partial Module modMain
                                         ByVal dataMode As String)
         Try
             Dim marriagePartyData As MarriageParty = ValidateMarriagePartyOne(dataReader, sqlDestConnection, licenseId, MarriagePartiesValidator.Type.Groom, logsList, logTemplate)
-            Dim iNewBridePartyID As Integer = 0
+            Dim iNewGroomPartyID As Integer = 0
 
             If dataMode = "Update Records" Then
                 Dim marriagePartyRec = DataController.MarriageParty.GetMarriageParty(licenseId, marriagePartyData.Type)
                 marriagePartyRec = UpdateExistingMarriagePartyFields(marriagePartyRec, marriagePartyData)
                 DataController.MarriageParty.UpdateMarriageParty(marriagePartyRec)
-                iNewBridePartyID = marriagePartyRec.ID
+                iNewGroomPartyID = marriagePartyRec.ID
             Else
                 DataController.MarriageParty.StoreMarriageParty(marriagePartyData)
-                iNewBridePartyID = GetNewRecordID(sqlDestConnection, "MarriageParties")
+                iNewGroomPartyID = GetNewRecordID(sqlDestConnection, "MarriageParties")
             End If
 
             ' Father first, then mother, as in the twin.
             Dim marriageParentsList As New List(Of MarriagePartyParent) From {
-                ValidateMarriagePartyOneParent(dataReader, sqlDestConnection, iNewBridePartyID, MarriagePartyParentsValidator.Type.Father, logsList, logTemplate),
-                ValidateMarriagePartyOneParent(dataReader, sqlDestConnection, iNewBridePartyID, MarriagePartyParentsValidator.Type.Mother, logsList, logTemplate)}
+                ValidateMarriagePartyOneParent(dataReader, sqlDestConnection, iNewGroomPartyID, MarriagePartyParentsValidator.Type.Father, logsList, logTemplate),
+                ValidateMarriagePartyOneParent(dataReader, sqlDestConnection, iNewGroomPartyID, MarriagePartyParentsValidator.Type.Mother, logsList, logTemplate)}
 
             If dataMode = "Update Records" Then
                 For Each marriagePartyParentData As MarriagePartyParent In marriageParentsList
-                    Dim marriagePartyParentRec = DataController.MarriagePartyParent.GetMarriagePartyParent(iNewBridePartyID, marriagePartyParentData.Type)
+                    Dim marriagePartyParentRec = DataController.MarriagePartyParent.GetMarriagePartyParent(iNewGroomPartyID, marriagePartyParentData.Type)
                     marriagePartyParentRec = UpdateExistingMarriagePartyParentFields(marriagePartyParentRec, marriagePartyParentData)
                     DataController.MarriagePartyParent.UpdateMarriagePartyParent(marriagePartyParentRec)
                 Next

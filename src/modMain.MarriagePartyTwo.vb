@@ -11,7 +11,7 @@ Partial Module modMain
     ''' validates them, and inserts or updates them. Errors are added to logsList and are never
     ''' rethrown, so the caller carries on with the next licence.
     ''' </summary>
-    Public Sub processGroomPartyTwoData(ByVal dataReader As OleDbDataReader,
+    Public Sub ProcessBridePartyTwoData(ByVal dataReader As OleDbDataReader,
                                         ByVal sqlDestConnection As SqlConnection,
                                         ByVal iDocID As Integer,
                                         ByVal docNumToLog As String,
@@ -20,13 +20,13 @@ Partial Module modMain
                                         ByVal licenseId As Integer?,
                                         ByVal dataMode As String)
 
-        Dim marriageParentsIdsListToInsert As New List(Of MarriagePartyParent)
+        Dim marriageParentsListToInsert As New List(Of MarriagePartyParent)
 
         ' An exception stops every step after it for this licence, and rows already written stay
         ' in the destination. For example, if the party has been stored and the father's
         ' validation throws, the party row remains and no parent rows are written.
         Try
-            'insert the marriage party groom data record
+            'insert the marriage party bride data record
             Dim validMarriagePartyData As New MarriagePartiesValidator()
 
             validMarriagePartyData.setLicenseID(licenseId)
@@ -68,11 +68,9 @@ Partial Module modMain
             validMarriagePartyData.setHasFelonyConviction(GetDataFieldAsBoolean(dataReader, MarriageParty2HasFelonyConvictionField, logsList, logTemplate))
             validMarriagePartyData.setIsFirstMarriage(GetDataFieldAsBoolean(dataReader, marriageParty2MarriageCountField, logsList, logTemplate), logsList, logTemplate)
 
-            Dim marriagePartyData As New ConversionStorage.Domain.MarriageParty()
-            ' The instance created on the line above is replaced by the result of Validate.
-            marriagePartyData = validMarriagePartyData.Validate()
+            Dim marriagePartyData As ConversionStorage.Domain.MarriageParty = validMarriagePartyData.Validate()
 
-            Dim iNewGroomPartyID As Integer = 0
+            Dim iNewBridePartyID As Integer = 0
 
             ' The comparison is exact and case-sensitive, so any other dataMode value takes the
             ' insert path. In insert mode the new ID is read back from MarriageParties after the
@@ -86,81 +84,77 @@ Partial Module modMain
                 ConversionStorage.DataController.MarriageParty.UpdateMarriageParty(marriagePartyRec)
 
                 'get the marriage party id for the marriage party parents
-                iNewGroomPartyID = marriagePartyRec.ID
+                iNewBridePartyID = marriagePartyRec.ID
             Else
                 'insert the marriage party data record
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParty(marriagePartyData)
 
                 'get the id of the party record
-                iNewGroomPartyID = GlobalMethods.GetNewRecordID(sqlDestConnection, "MarriageParties")
+                iNewBridePartyID = GlobalMethods.GetNewRecordID(sqlDestConnection, "MarriageParties")
 
             End If
 
-            'insert the marriage party groom father data record
+            'insert the marriage party bride father data record
             Dim validMarriagePartyParentData As New MarriagePartyParentsValidator()
 
             ' The parents need the party ID, so the party must be written or fetched before this
             ' point.
-            validMarriagePartyParentData.setPartyID(iNewGroomPartyID)
+            validMarriagePartyParentData.setPartyID(iNewBridePartyID)
             validMarriagePartyParentData.setType(MarriagePartyParentsValidator.Type.Father)
             validMarriagePartyParentData.setFullName(GetDataField(dataReader, marriageParty2FatherFullNameField), logsList, logTemplate)
             validMarriagePartyParentData.setPOB(GetDataFieldAsInteger(dataReader, marriageParty2FatherPOBField, logsList, logTemplate), sqlDestConnection, logsList, logTemplate)
 
-            Dim marriagePartyParentGroomFatherData As New ConversionStorage.Domain.MarriagePartyParent
-
             ' The result is added to the insert list without a Nothing check.
-            marriagePartyParentGroomFatherData = validMarriagePartyParentData.Validate()
+            Dim marriagePartyParentBrideFatherData As ConversionStorage.Domain.MarriagePartyParent = validMarriagePartyParentData.Validate()
 
             'add this to the array to insert later
-            marriageParentsIdsListToInsert.Add(marriagePartyParentGroomFatherData)
+            marriageParentsListToInsert.Add(marriagePartyParentBrideFatherData)
 
-            'insert the marriage party groom mother data record
+            'insert the marriage party bride mother data record
             validMarriagePartyParentData = New MarriagePartyParentsValidator()
 
             ' A fresh validator is used so that none of the father's values carry over to the
             ' mother.
-            validMarriagePartyParentData.setPartyID(iNewGroomPartyID)
+            validMarriagePartyParentData.setPartyID(iNewBridePartyID)
             validMarriagePartyParentData.setType(MarriagePartyParentsValidator.Type.Mother)
             validMarriagePartyParentData.setFullName(GetDataField(dataReader, marriageParty2MotherFullNameField), logsList, logTemplate)
             validMarriagePartyParentData.setPOB(GetDataFieldAsInteger(dataReader, marriageParty2MotherPOBField, logsList, logTemplate), sqlDestConnection, logsList, logTemplate)
 
-            Dim marriagePartyParentGroomMotherData As New ConversionStorage.Domain.MarriagePartyParent
-
-            marriagePartyParentGroomMotherData = validMarriagePartyParentData.Validate()
+            Dim marriagePartyParentBrideMotherData As ConversionStorage.Domain.MarriagePartyParent = validMarriagePartyParentData.Validate()
 
             'add this to the array to insert later
-            marriageParentsIdsListToInsert.Add(marriagePartyParentGroomMotherData)
+            marriageParentsListToInsert.Add(marriagePartyParentBrideMotherData)
 
             'insert the new marriage party parents records
-            If marriageParentsIdsListToInsert.Any() Then
+            If marriageParentsListToInsert.Any() Then
                 ' In update mode the list is not used. Each parent is fetched and updated on its
                 ' own, and a parent whose validation returned Nothing is skipped.
                 If dataMode = "Update Records" Then
                     'make sure the update only gets called with successfully validated data
-                    If Not IsNothing(marriagePartyParentGroomFatherData) Then
+                    If Not IsNothing(marriagePartyParentBrideFatherData) Then
                         'get the record based on existing ids
-                        Dim marriagePartyParentRec = ConversionStorage.DataController.MarriagePartyParent.GetMarriagePartyParent(iNewGroomPartyID, 1)
+                        Dim marriagePartyParentRec = ConversionStorage.DataController.MarriagePartyParent.GetMarriagePartyParent(iNewBridePartyID, MarriagePartyParentsValidator.Type.Father)
 
                         'update the existing record
-                        marriagePartyParentRec = GlobalMethods.UpdateExistingMarriagePartyParentFields(marriagePartyParentRec, marriagePartyParentGroomFatherData)
+                        marriagePartyParentRec = GlobalMethods.UpdateExistingMarriagePartyParentFields(marriagePartyParentRec, marriagePartyParentBrideFatherData)
                         ' The fetched record is merged with the validated values and then written
                         ' back.
                         ConversionStorage.DataController.MarriagePartyParent.UpdateMarriagePartyParent(marriagePartyParentRec)
                     End If
 
                     'make sure the update only gets called with successfully validated data
-                    If Not IsNothing(marriagePartyParentGroomMotherData) Then
+                    If Not IsNothing(marriagePartyParentBrideMotherData) Then
                         'get the record based on existing ids
-                        Dim marriagePartyParentRec = ConversionStorage.DataController.MarriagePartyParent.GetMarriagePartyParent(iNewGroomPartyID, 2)
+                        Dim marriagePartyParentRec = ConversionStorage.DataController.MarriagePartyParent.GetMarriagePartyParent(iNewBridePartyID, MarriagePartyParentsValidator.Type.Mother)
 
                         'update the existing record
-                        marriagePartyParentRec = GlobalMethods.UpdateExistingMarriagePartyParentFields(marriagePartyParentRec, marriagePartyParentGroomMotherData)
+                        marriagePartyParentRec = GlobalMethods.UpdateExistingMarriagePartyParentFields(marriagePartyParentRec, marriagePartyParentBrideMotherData)
                         ConversionStorage.DataController.MarriagePartyParent.UpdateMarriagePartyParent(marriagePartyParentRec)
                     End If
                 Else
                     ' In insert mode both parents are stored in one call, in the order they were
                     ' added: father, then mother.
-                    ConversionStorage.DataController.MarriagePartyParent.StoreMarriagePartyParents(marriageParentsIdsListToInsert)
+                    ConversionStorage.DataController.MarriagePartyParent.StoreMarriagePartyParents(marriageParentsListToInsert)
                 End If
             End If
         Catch ex As Exception

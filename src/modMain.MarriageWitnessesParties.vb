@@ -21,48 +21,45 @@ Partial Module modMain
             Dim witness1 As Domain.MarriageWitness
             ' Each validator logs field problems to logsList as it goes. Validate returns Nothing
             ' when the person is not kept, and such a person is neither stored nor updated.
-            Dim v1 As New MarriageWitnessesValidator
-            v1.setLicenseID(licenseId)
-            v1.setWitnessType(MarriageWitnessesValidator.Type.Witness)
-            v1.setFullName(GetDataField(dataReader, marriageWitness1NameField), logsList, logTemplate)
-            v1.setStreet(GetDataField(dataReader, marriageWitness1AddressField), logsList, logTemplate)
-            v1.setCity(GetDataField(dataReader, marriageWitness1CityField), logsList, logTemplate)
-            v1.setState(sqlDestConnection, GetDataField(dataReader, marriageWitness1StateField), logsList, logTemplate)
-            v1.setZip(GetDataField(dataReader, marriageWitness1ZipField), logsList, logTemplate)
-            witness1 = New Domain.MarriageWitness
-            witness1 = v1.Validate()
+            Dim witness1Validator As New MarriageWitnessesValidator
+            witness1Validator.setLicenseID(licenseId)
+            witness1Validator.setWitnessType(MarriageWitnessesValidator.Type.Witness)
+            witness1Validator.setFullName(GetDataField(dataReader, marriageWitness1NameField), logsList, logTemplate)
+            witness1Validator.setStreet(GetDataField(dataReader, marriageWitness1AddressField), logsList, logTemplate)
+            witness1Validator.setCity(GetDataField(dataReader, marriageWitness1CityField), logsList, logTemplate)
+            witness1Validator.setState(sqlDestConnection, GetDataField(dataReader, marriageWitness1StateField), logsList, logTemplate)
+            witness1Validator.setZip(GetDataField(dataReader, marriageWitness1ZipField), logsList, logTemplate)
+            witness1 = witness1Validator.Validate()
             If Not IsNothing(witness1) Then
                 witnessCollection.Add(witness1)
             End If
 
             Dim witness2 As Domain.MarriageWitness
-            Dim v2 As New MarriageWitnessesValidator
-            v2.setLicenseID(licenseId)
-            v2.setWitnessType(MarriageWitnessesValidator.Type.Witness)
-            v2.setFullName(GetDataField(dataReader, marriageWitness2NameField), logsList, logTemplate)
-            v2.setStreet(GetDataField(dataReader, marriageWitness2AddressField), logsList, logTemplate)
-            v2.setCity(GetDataField(dataReader, marriageWitness2CityField), logsList, logTemplate)
-            v2.setState(sqlDestConnection, GetDataField(dataReader, marriageWitness2StateField), logsList, logTemplate)
-            v2.setZip(GetDataField(dataReader, marriageWitness2ZipField), logsList, logTemplate)
-            witness2 = New Domain.MarriageWitness
-            witness2 = v2.Validate()
+            Dim witness2Validator As New MarriageWitnessesValidator
+            witness2Validator.setLicenseID(licenseId)
+            witness2Validator.setWitnessType(MarriageWitnessesValidator.Type.Witness)
+            witness2Validator.setFullName(GetDataField(dataReader, marriageWitness2NameField), logsList, logTemplate)
+            witness2Validator.setStreet(GetDataField(dataReader, marriageWitness2AddressField), logsList, logTemplate)
+            witness2Validator.setCity(GetDataField(dataReader, marriageWitness2CityField), logsList, logTemplate)
+            witness2Validator.setState(sqlDestConnection, GetDataField(dataReader, marriageWitness2StateField), logsList, logTemplate)
+            witness2Validator.setZip(GetDataField(dataReader, marriageWitness2ZipField), logsList, logTemplate)
+            witness2 = witness2Validator.Validate()
             If Not IsNothing(witness2) Then
                 witnessCollection.Add(witness2)
             End If
 
             Dim officient As Domain.MarriageWitness
-            Dim v3 As New MarriageWitnessesValidator
-            v3.setLicenseID(licenseId)
-            v3.setWitnessType(MarriageWitnessesValidator.Type.Officient)
-            v3.setFullName(GetDataField(dataReader, marriageOfficientNameField), logsList, logTemplate)
-            v3.setStreet(GetDataField(dataReader, marriageOfficientAddressField), logsList, logTemplate)
-            v3.setCity(GetDataField(dataReader, marriageOfficientCityField), logsList, logTemplate)
-            v3.setState(sqlDestConnection, GetDataField(dataReader, marriageOfficientStateField), logsList, logTemplate)
-            v3.setZip(GetDataField(dataReader, marriageOfficientZipField), logsList, logTemplate)
+            Dim officientValidator As New MarriageWitnessesValidator
+            officientValidator.setLicenseID(licenseId)
+            officientValidator.setWitnessType(MarriageWitnessesValidator.Type.Officient)
+            officientValidator.setFullName(GetDataField(dataReader, marriageOfficientNameField), logsList, logTemplate)
+            officientValidator.setStreet(GetDataField(dataReader, marriageOfficientAddressField), logsList, logTemplate)
+            officientValidator.setCity(GetDataField(dataReader, marriageOfficientCityField), logsList, logTemplate)
+            officientValidator.setState(sqlDestConnection, GetDataField(dataReader, marriageOfficientStateField), logsList, logTemplate)
+            officientValidator.setZip(GetDataField(dataReader, marriageOfficientZipField), logsList, logTemplate)
             ' Only the officiant has a title. Both witnesses are built without one.
-            v3.setTitle(GetDataField(dataReader, marriageOfficientTitleField), logsList, logTemplate)
-            officient = New Domain.MarriageWitness
-            officient = v3.Validate()
+            officientValidator.setTitle(GetDataField(dataReader, marriageOfficientTitleField), logsList, logTemplate)
+            officient = officientValidator.Validate()
             If Not IsNothing(officient) Then
                 witnessCollection.Add(officient)
             End If
@@ -122,7 +119,7 @@ Partial Module modMain
         Try
 
             Dim strSQL_Parties As String
-            Dim myParties As New Odbc.OdbcCommand
+            Dim partiesCommand As New Odbc.OdbcCommand
             Dim dtParties As New DataTable
             Dim readerParties As Odbc.OdbcDataReader
             Dim adapterParties As New Odbc.OdbcDataAdapter
@@ -137,14 +134,14 @@ Partial Module modMain
 
             ' ODBC binds parameters by position to "?". The name is ignored, and this single
             ' parameter is reused by the groom query.
-            myParties.Parameters.AddWithValue("LicenseNumber", strLicenseNumber)
+            partiesCommand.Parameters.AddWithValue("LicenseNumber", strLicenseNumber)
 
             ' Only the license value is parameterized. The table and column names come from the
             ' configured variables, and the bride and groom tables must use the same license
             ' column name as the source record.
             strSQL_Parties = "SELECT * FROM " & marriageBrideTable & " WHERE " & marriageLicenseNumberField & " = ?"
-            myParties.CommandText = strSQL_Parties
-            adapterParties.SelectCommand = myParties
+            partiesCommand.CommandText = strSQL_Parties
+            adapterParties.SelectCommand = partiesCommand
             ' The table is filled only to count rows for the counter passed below. The rows
             ' themselves are read again through the reader.
             adapterParties.Fill(dtParties)
@@ -155,7 +152,7 @@ Partial Module modMain
 
             Dim brideId As Integer
             'get bride info
-            readerParties = myParties.ExecuteReader
+            readerParties = partiesCommand.ExecuteReader
             While readerParties.Read
                 iCounter = iCounter + 1
 
@@ -170,8 +167,8 @@ Partial Module modMain
 
             'get groom info
             strSQL_Parties = "SELECT * FROM " & marriageGroomTable & " WHERE " & marriageLicenseNumberField & " = ?"
-            myParties.CommandText = strSQL_Parties
-            adapterParties.SelectCommand = myParties
+            partiesCommand.CommandText = strSQL_Parties
+            adapterParties.SelectCommand = partiesCommand
             ' Without Clear, Fill appends rows, so one bride and one groom would count as 2
             ' grooms.
             dtParties.Clear()
@@ -182,7 +179,7 @@ Partial Module modMain
             iCounter = 0
 
             Dim groomId As Integer
-            readerParties = myParties.ExecuteReader
+            readerParties = partiesCommand.ExecuteReader
             While readerParties.Read
                 iCounter = iCounter + 1
 
@@ -191,7 +188,7 @@ Partial Module modMain
                 ProcessMarriagePartiesParents(readerParties, sqlDestConnection, iCounter, iRecCntr, logs, groomId)
             End While
             readerParties.Close()
-            myParties.Dispose()
+            partiesCommand.Dispose()
 
         Catch ex As Exception
             Dim logEntry As ConversionLog = New Domain.ConversionLog With {.DocID = iDocID, .DocNumber = docNumToLog, .OriginalValue = String.Empty, .NewValue = String.Empty, .Exception = ex.Message, .InnerException = String.Empty, .Comment = "Exception occurred writing marraige party record", .ConversionSection = ConversionSections.Parties.ToString, .Type = EventType.Exception.ToString}
@@ -235,7 +232,7 @@ Partial Module modMain
     End Sub
 
     ''' <summary>
-    ''' Builds a party from the marriageParty… fields: the same setters as processGroomPartyTwoData
+    ''' Builds a party from the marriageParty… fields: the same setters as ProcessBridePartyTwoData
     ''' uses with the marriageParty2… fields.
     ''' </summary>
     Private Function ValidateMarriagePartyOne(dataReader As Object, sqlDestConnection As SqlConnection, licenseId As Integer?, partyType As MarriagePartiesValidator.Type, logsList As List(Of ConversionLog), logTemplate As ConversionLog) As MarriageParty
