@@ -6,12 +6,6 @@ Imports ConversionStorage.Domain
 ''' </summary>
 Public Class ConversionLogWriter
 
-    Private ReadOnly eSection As ConversionSections
-
-    Public Sub New(section As ConversionSections)
-        eSection = section
-    End Sub
-
     ''' <summary>
     ''' A copy of logTemplate (its document, number and section) carrying this event.
     ''' </summary>

@@ -12,9 +12,9 @@ Partial Module modMain
         ' Starts as "Unknown" so that failures before the document number is read are still logged
         ' under a name.
         Dim validatorLog As New ConversionStorage.Domain.ConversionLog With {.DocNumber = "Unknown", .ConversionSection = GlobalMethods.ConversionSections.Documents.ToString}
-        Dim sCountyName As String = String.Empty
-        Dim sCountyID As String = String.Empty
-        Dim countyId As Integer = 0
+        Dim sInstrumentName As String = String.Empty
+        Dim sInstrumentCode As String = String.Empty
+        Dim instrumentID As Integer = 0
         Dim adFunction As String = String.Empty
         ' The add-or-update mode comes from the form and applies to every record.
         If frmMain.radAddDocs.Checked Then
@@ -63,28 +63,28 @@ Partial Module modMain
 
             'Retrieve instrument code
             Dim documentCodeDecimal As Decimal = GlobalMethods.GetDataFieldAsDecimal(dataReader, docInstCodeField, logsList, validatorLog)
-            sCountyID = ""
-            ' A code that has no entry leaves sCountyID Nothing, the same as a code mapped to an
+            sInstrumentCode = ""
+            ' A code that has no entry leaves sInstrumentCode Nothing, the same as a code mapped to an
             ' empty or null value.
-            instMap.TryGetValue(documentCodeDecimal, sCountyID)
+            instMap.TryGetValue(documentCodeDecimal, sInstrumentCode)
 
 
             ' Unmapped instruments are filed under the CONVERSION instrument instead of being
             ' dropped.
-            If String.IsNullOrEmpty(sCountyID) Then
+            If String.IsNullOrEmpty(sInstrumentCode) Then
                 'This is the big change, prior to 9/22/2023, it would just skip the records.  Now, they will be cast as CONVERSION documnets
-                sCountyName = "CONVERSION"
-                validator.setInstrumentName(sqlDestConnection, sCountyName, logsList, validatorLog)
+                sInstrumentName = "CONVERSION"
+                validator.setInstrumentName(sqlDestConnection, sInstrumentName, logsList, validatorLog)
 
-                countyId = GlobalMethods.GetInstIDByCode(sqlDestConnection, sCountyName)
+                instrumentID = GlobalMethods.GetInstIDByCode(sqlDestConnection, sInstrumentName)
             Else
-                'Set county id.
-                validator.setInstrumentCode(sqlDestConnection, sCountyID, logsList, validatorLog)
-                countyId = GlobalMethods.GetInstIDByCode(sqlDestConnection, sCountyID)
+                'Set instrument code.
+                validator.setInstrumentCode(sqlDestConnection, sInstrumentCode, logsList, validatorLog)
+                instrumentID = GlobalMethods.GetInstIDByCode(sqlDestConnection, sInstrumentCode)
 
             End If
 
-            Dim deptID As Integer = GlobalMethods.GetDepartmentIDFromInstrument(sqlDestConnection, countyId)
+            Dim deptID As Integer = GlobalMethods.GetDepartmentIDFromInstrument(sqlDestConnection, instrumentID)
             ' A department of 0 from the lookup falls back to department 1.
             If deptID = 0 Then deptID = 1
 
@@ -229,7 +229,7 @@ Partial Module modMain
             Dim docPage As String = GlobalMethods.GetDataFieldAsDecimal(dataReader, docPageField, logsList, validatorLog)
             Dim pageParsed As String = ""
             If docPage <> Nothing Then
-                pageParsed = docPage.ToString
+                pageParsed = docPage
                 If pageParsed = "0" Then
                     pageParsed = ""
                 End If
@@ -310,7 +310,7 @@ Partial Module modMain
 
                     End If
                 Else
-                    GlobalMethods.WriteConversionLog(0, validatorLog.DocNumber, sCountyName, sCountyID, "Unable to find existing docId", "No DocID found", "Unable to find document docId to do update", GlobalMethods.ConversionSections.Documents.ToString, GlobalMethods.EventType.Invalid_Entry.ToString)
+                    GlobalMethods.WriteConversionLog(0, validatorLog.DocNumber, sInstrumentName, sInstrumentCode, "Unable to find existing docId", "No DocID found", "Unable to find document docId to do update", GlobalMethods.ConversionSections.Documents.ToString, GlobalMethods.EventType.Invalid_Entry.ToString)
                 End If
             Else
                 'Insert Doc Record
@@ -373,9 +373,9 @@ Partial Module modMain
 
 
         Catch ex As Exception
-            ' Any exception ends this record only. It is logged with the county name and ID as far
+            ' Any exception ends this record only. It is logged with the instrument name and code as far
             ' as they were set.
-            GlobalMethods.WriteConversionLog(0, validatorLog.DocNumber, sCountyName, sCountyID, ex.Message, If(ex.InnerException IsNot Nothing, ex.InnerException.ToString, String.Empty), "Exception occurred creating document record", GlobalMethods.ConversionSections.Documents.ToString, GlobalMethods.EventType.Exception.ToString)
+            GlobalMethods.WriteConversionLog(0, validatorLog.DocNumber, sInstrumentName, sInstrumentCode, ex.Message, If(ex.InnerException IsNot Nothing, ex.InnerException.ToString, String.Empty), "Exception occurred creating document record", GlobalMethods.ConversionSections.Documents.ToString, GlobalMethods.EventType.Exception.ToString)
         End Try
         ' Logs still pending after an exception are stored with this record, not the next one.
         If logsList.Any Then

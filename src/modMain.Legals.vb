@@ -17,7 +17,6 @@ Partial Module modMain
         Dim masterDocNumber As String = String.Empty
         Dim convLog As New ConversionLog With {.ConversionSection = GlobalMethods.ConversionSections.Legals.ToString}
         Dim convLogList As New List(Of ConversionLog)
-        Dim convLogWriter As New ConversionLogWriter(GlobalMethods.ConversionSections.Documents)
 
         Try
             masterDocNumber = GetDataField(dataReader, legalDocKeyField)
@@ -168,7 +167,6 @@ Partial Module modMain
         Dim masterDocNumber As String = String.Empty
         Dim convLog As New ConversionLog With {.ConversionSection = GlobalMethods.ConversionSections.Legals.ToString}
         Dim convLogList As New List(Of ConversionLog)
-        Dim convLogWriter As New ConversionLogWriter(GlobalMethods.ConversionSections.Documents)
 
         Try
             masterDocNumber = GetDataField(dataReader, legalDocKeyField)
@@ -254,7 +252,6 @@ Partial Module modMain
         Dim masterDocNumber As String = String.Empty
         Dim convLog As New ConversionLog With {.ConversionSection = GlobalMethods.ConversionSections.Legals.ToString}
         Dim convLogList As New List(Of ConversionLog)
-        Dim convLogWriter As New ConversionLogWriter(GlobalMethods.ConversionSections.Documents)
 
         Try
             masterDocNumber = GetDataField(dataReader, legalDocKeyField)

@@ -143,7 +143,7 @@ Partial Module modMain
     End Sub
 
     Public Sub ProcessParties(ByVal dataReader As Object, ByVal sqlDestConnection As SqlClient.SqlConnection, ByVal partyType As PartiesValidator.PartyType, ByVal status As Status, ByVal logsList As List(Of ConversionLog))
-        Dim newParty As PartiesValidator = New PartiesValidator
+        Dim partyValidator As PartiesValidator = New PartiesValidator
         Dim docID As Integer
         Dim validatedParty As Party
         Dim logEntry As New ConversionLog
@@ -165,17 +165,16 @@ Partial Module modMain
                 status.UpdateStatus("Converting Grantees for doc# " & docKey)
             End If
 
-            newParty.setPartyName(GetDataField(dataReader, sPartyNameField), logsList, logEntry)
+            partyValidator.setPartyName(GetDataField(dataReader, sPartyNameField), logsList, logEntry)
             ' The sort is read back from the destination for each row. If the document already has
             ' 2 parties of this type, the new one gets 3, so the order follows the DOC_NUMB row
             ' order.
             Dim currentSort As Integer = GetPartySort(sqlDestConnection, docID, partyType)
-            newParty.setSortOrder(currentSort + 1, logsList, logEntry)
-            newParty.setPartyType(partyType)
-            newParty.setDocID(docID)
+            partyValidator.setSortOrder(currentSort + 1, logsList, logEntry)
+            partyValidator.setPartyType(partyType)
+            partyValidator.setDocID(docID)
 
-            validatedParty = New Party
-            validatedParty = newParty.Validate
+            validatedParty = partyValidator.Validate
 
             ' Nothing means validation rejected the party, and nothing is stored for this row.
             If Not validatedParty Is Nothing Then
@@ -211,11 +210,11 @@ Partial Module modMain
         Dim sSourceData As String
         Dim srcTable As String
         Dim cmdRecordCount As New SqlClient.SqlCommand
-        Dim cmd As Object
+        Dim cmdRowCount As Object
         Dim da As Object
         Dim dt As DataTable
 
-        Dim cmdRowCount As Object
+        Dim cmd As Object
         Dim sRowCount As String
         Dim rowCount As Integer
         Dim reader As OleDbDataReader
@@ -228,30 +227,28 @@ Partial Module modMain
         dt = New DataTable
 
         '========= Get Subdivision Legal records =======
-        cmdRowCount = New OleDbCommand
         cmd = New OleDbCommand
+        cmdRowCount = New OleDbCommand
         da = New OleDbDataAdapter
         srcTable = legalSubDivTable
 
-        cmdRowCount.Connection = conSrc
         cmd.Connection = conSrc
+        cmdRowCount.Connection = conSrc
         cmdRecordCount.Connection = sqlDestConnection
 
         sSourceData = "SELECT * FROM " & srcTable & " ORDER BY DOC_NUMB"
 
-        ' In this routine the names are swapped: cmdRowCount carries the data query and feeds the
-        ' reader, while cmd carries the COUNT(*).
-        cmdRowCount.CommandText = sSourceData
+        cmd.CommandText = sSourceData
 
         If ApplicationDeployment.IsNetworkDeployed = True Or frmMain.chkDataTable.Checked = False Then
 
             sRowCount = "SELECT COUNT(*) FROM " & srcTable
 
-            cmd.CommandText = sRowCount
-            rowCount = Val(cmd.ExecuteScalar & "")
+            cmdRowCount.CommandText = sRowCount
+            rowCount = Val(cmdRowCount.ExecuteScalar & "")
         Else
 
-            da.SelectCommand = cmdRowCount
+            da.SelectCommand = cmd
             da.SelectCommand.CommandTimeout = 0  '--No timeout - potentially very long-running query...
             da.Fill(dt)
             rowCount = dt.Rows.Count
@@ -261,7 +258,7 @@ Partial Module modMain
 
         progressStatus = New Status(rowCount)
 
-        reader = cmdRowCount.executeReader
+        reader = cmd.executeReader
 
         While reader.Read And Not frmMain.CheckBoxCancel.Checked
             progressStatus.incrementCount()
@@ -270,7 +267,7 @@ Partial Module modMain
 
         End While
         reader.Close()
-        cmdRowCount.Dispose()
+        cmd.Dispose()
         cmdRecordCount.Dispose()
 
     End Sub
@@ -279,7 +276,6 @@ Partial Module modMain
         Dim docId As Integer = 0
         Dim logEntry As New ConversionLog() With {.ConversionSection = ConversionSections.Legals.ToString}
         Dim logsList As New List(Of ConversionLog)
-        Dim logger As New ConversionLogWriter(ConversionSections.Documents)
         Try
             docKeyText = GetDataField(dataReader, legalDocKeyField)
             status.UpdateStatus("Converting Subdiv Legal for doc# " & docKeyText)
@@ -293,22 +289,22 @@ Partial Module modMain
                 lowLot = 0
                 highLot = 0
 
-                Dim lowLotTest As Decimal = GetDataFieldAsDecimal(dataReader, legalLowLotField, logsList, logEntry)
+                Dim lowLotValue As Decimal = GetDataFieldAsDecimal(dataReader, legalLowLotField, logsList, logEntry)
                 ' A zero low lot means the legal has no lot number.
-                If lowLotTest = 0 Then
+                If lowLotValue = 0 Then
                     lowLot = 0 'ignore ?
                 Else
                     ' Convert.ToInt32 on a Decimal rounds to the nearest even number, so 2.5
                     ' becomes 2 and 3.5 becomes 4.
-                    lowLot = Convert.ToInt32(lowLotTest)
+                    lowLot = Convert.ToInt32(lowLotValue)
                 End If
 
-                Dim highLotText As Decimal = GetDataFieldAsDecimal(dataReader, legalHighLotField, logsList, logEntry)
+                Dim highLotValue As Decimal = GetDataFieldAsDecimal(dataReader, legalHighLotField, logsList, logEntry)
                 ' A missing high lot, or a zero low lot, turns the range into the single low lot.
-                If highLotText = 0 OrElse lowLot = 0 Then
+                If highLotValue = 0 OrElse lowLot = 0 Then
                     highLot = lowLot
                 Else
-                    highLot = Convert.ToInt32(highLotText)
+                    highLot = Convert.ToInt32(highLotValue)
                     ' A fractional value such as 0.4 rounds to 0 and is treated as a missing high
                     ' lot.
                     If highLot = 0 Then
@@ -362,11 +358,11 @@ Partial Module modMain
         Dim sSourceData As String
         Dim srcTable As String
         Dim cmdRecordCount As New SqlClient.SqlCommand
-        Dim cmd As Object
+        Dim cmdRowCount As Object
         Dim da As Object
         Dim dt As DataTable
 
-        Dim cmdRowCount As Object
+        Dim cmd As Object
         Dim sRowCount As String
         Dim rowCount As Integer
         Dim reader As OleDbDataReader
@@ -379,29 +375,28 @@ Partial Module modMain
         dt = New DataTable
 
         '========= Get Township Legal records =======
-        cmdRowCount = New OleDbCommand
         cmd = New OleDbCommand
+        cmdRowCount = New OleDbCommand
         da = New OleDbDataAdapter
         srcTable = legalTownshipTable
 
-        cmdRowCount.Connection = conSrc
         cmd.Connection = conSrc
+        cmdRowCount.Connection = conSrc
         cmdRecordCount.Connection = sqlDestConnection
 
         sSourceData = "SELECT * FROM " & srcTable & " ORDER BY DOC_NUMB"
-        ' As with subdivisions, cmdRowCount holds the data query and cmd holds the count.
-        cmdRowCount.CommandText = sSourceData
+        cmd.CommandText = sSourceData
 
         If ApplicationDeployment.IsNetworkDeployed = True Or frmMain.chkDataTable.Checked = False Then
 
             sRowCount = "SELECT COUNT(*) FROM " & srcTable
 
-            cmd.CommandText = sRowCount
-            rowCount = Val(cmd.ExecuteScalar & "")
+            cmdRowCount.CommandText = sRowCount
+            rowCount = Val(cmdRowCount.ExecuteScalar & "")
         Else
 
 
-            da.SelectCommand = cmdRowCount
+            da.SelectCommand = cmd
             da.SelectCommand.CommandTimeout = 0  '--No timeout - potentially very long-running query...
             da.Fill(dt)
             rowCount = dt.Rows.Count
@@ -409,7 +404,7 @@ Partial Module modMain
 
         progressStatus = New Status(rowCount)
 
-        reader = cmdRowCount.executeReader
+        reader = cmd.executeReader
 
         While reader.Read And Not frmMain.CheckBoxCancel.Checked
             progressStatus.incrementCount()
@@ -418,7 +413,7 @@ Partial Module modMain
 
         End While
         reader.Close()
-        cmdRowCount.Dispose()
+        cmd.Dispose()
         cmdRecordCount.Dispose()
 
 

@@ -23,13 +23,13 @@ Partial Module modMain
         'Create an object to hold the SQL for the join for the related docs in the DF database
         Dim sqlCommand As New SqlCommand
         Dim conversionCommand As Object
-        Dim dataTableCommand As Object
+        Dim countCommand As Object
         Dim dbAdapter As Object
         'Create a string to designate the table we are working with in the select statement
         Dim tableSource As String = String.Empty
 
         conversionCommand = New OleDb.OleDbCommand
-        dataTableCommand = New OleDb.OleDbCommand
+        countCommand = New OleDb.OleDbCommand
         dbAdapter = New OleDb.OleDbDataAdapter
 
         tableSource = relatedDocsTable
@@ -38,7 +38,7 @@ Partial Module modMain
         Dim processCount As Integer = 0
 
         conversionCommand.Connection = conSrc
-        dataTableCommand.Connection = conSrc
+        countCommand.Connection = conSrc
         sqlCommand.Connection = sqlDestConnection
         strSelect = "SELECT DISTINCT * FROM " & tableSource
 
@@ -54,10 +54,10 @@ Partial Module modMain
         If (System.Deployment.Application.ApplicationDeployment.IsNetworkDeployed Or
             frmMain.chkDataTable.Checked = False) Then
 
-            dataTableCommand.CommandText = "SELECT COUNT(*) FROM " & tableSource
+            countCommand.CommandText = "SELECT COUNT(*) FROM " & tableSource
             ' Val returns 0 for a result it cannot read as a number, so the progress total falls
             ' back to zero instead of throwing.
-            processCount = Val(dataTableCommand.ExecuteScalar & "")
+            processCount = Val(countCommand.ExecuteScalar & "")
         Else
 
             dbAdapter.SelectCommand = conversionCommand
@@ -91,7 +91,7 @@ Partial Module modMain
         tableSource = relatedDocsTable2
 
         conversionCommand.Connection = conSrc
-        dataTableCommand.Connection = conSrc
+        countCommand.Connection = conSrc
         sqlCommand.Connection = sqlDestConnection
         strSelect = "SELECT DISTINCT * FROM " & tableSource
 
@@ -100,8 +100,8 @@ Partial Module modMain
         If (System.Deployment.Application.ApplicationDeployment.IsNetworkDeployed Or
             frmMain.chkDataTable.Checked = False) Then
 
-            dataTableCommand.CommandText = "SELECT COUNT(*) FROM " & tableSource
-            processCount = Val(dataTableCommand.ExecuteScalar & "")
+            countCommand.CommandText = "SELECT COUNT(*) FROM " & tableSource
+            processCount = Val(countCommand.ExecuteScalar & "")
         Else
 
             ' A new table is needed here, otherwise Fill would add these rows to the first table's
@@ -174,9 +174,7 @@ Partial Module modMain
                     'tie well to the actual documents on hand ( beacause the data was entered the book value used for save the volume
                     'number in some cases in erroe
                     'so we are going to try and fins "doc" in the values
-                    Dim strTest As String = relatedStr
                     Dim strDocnum As String = ""
-                    Dim strDocType As String = ""
                     Dim strBookNum As String = ""
                     Dim strPageNum As String = ""
                     strDocnum = relatedStr
@@ -184,14 +182,14 @@ Partial Module modMain
                     ' "DOC #123" would give "#123". Examples: "123" gives "123", "SEE DOC #123"
                     ' gives "123", "DOC 123" gives "123", "BK 4 #123" gives "123". If there is a
                     ' space but no marker, the whole trimmed text is kept.
-                    If strTest.Contains(" ") = False Then
-                        strDocnum = strTest
-                    ElseIf strTest.Contains("DOC #") = True Then
-                        strDocnum = strTest.Substring(strTest.LastIndexOf("DOC #") + 5)
-                    ElseIf strTest.Contains("DOC ") = True Then
-                        strDocnum = strTest.Substring(strTest.LastIndexOf("DOC ") + 4)
-                    ElseIf strTest.Contains("#") = True Then
-                        strDocnum = strTest.Substring(strTest.LastIndexOf("#") + 1)
+                    If relatedStr.Contains(" ") = False Then
+                        strDocnum = relatedStr
+                    ElseIf relatedStr.Contains("DOC #") = True Then
+                        strDocnum = relatedStr.Substring(relatedStr.LastIndexOf("DOC #") + 5)
+                    ElseIf relatedStr.Contains("DOC ") = True Then
+                        strDocnum = relatedStr.Substring(relatedStr.LastIndexOf("DOC ") + 4)
+                    ElseIf relatedStr.Contains("#") = True Then
+                        strDocnum = relatedStr.Substring(relatedStr.LastIndexOf("#") + 1)
                     End If
 
                     If String.IsNullOrWhiteSpace(strDocnum) = False Then
@@ -225,9 +223,8 @@ Partial Module modMain
 
                     If hasRelatedData = True Then
 
-                        Dim rlDoc As New ConversionStorage.Domain.RelatedDocument
                         'ok we have something so lets vsalidate
-                        rlDoc = validator.Validate
+                        Dim rlDoc As ConversionStorage.Domain.RelatedDocument = validator.Validate
 
                         'Now to to our convresion logic
 
@@ -322,8 +319,6 @@ Partial Module modMain
 
         Dim conversionCommand As Object
         Dim dbAdapter As Object
-        'Create a string to designate the table we are working with in the select statement
-        Dim tableSource As String = String.Empty
         Dim intCnt As Integer
         Dim statusLog As Status
 
@@ -335,7 +330,6 @@ Partial Module modMain
             dbAdapter = New Odbc.OdbcDataAdapter
         End If
 
-        tableSource = instrumentsTable
         Dim strSelect As String
         ' One log list is shared by every licence row in this run.
         Dim conversionLogs As New List(Of ConversionLog)

@@ -72,8 +72,8 @@ Partial Module modMain
         Dim subdivisionCode As String = GetDataField(dr, subdivCodeField)
         valSub.setSubdivisionCode(subdivisionCode, True, validConversionLogs, conversionLog)
 
-        Dim newDB2Subdivision As Subdivision = valSub.Validate()
-        InsertSubdivision(newDB2Subdivision)
+        Dim newSubdivision As Subdivision = valSub.Validate()
+        InsertSubdivision(newSubdivision)
 
         ' The list is new for each subdivision, so it holds only this row's entries.
         If validConversionLogs.Any Then
@@ -173,35 +173,35 @@ Partial Module modMain
             ' One pass turns each pair of spaces into one, so that a double space does not leave
             ' an empty token that throws off the token count.
             city = city.Replace("  ", " ")
-            Dim streetArray As String() = city.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim cityArray As String() = city.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
             ' Splits "City State Zip" on single spaces. The last token counts as a zip when it is
             ' numeric or holds a hyphen, so "Springfield IL 62701" and "Springfield IL 62701-1234"
             ' both give city, state and zip. Four or five tokens mean a two- or three-word city,
             ' as in "Salt Lake City UT 84101". Any other shape keeps the whole text as the city.
-            If streetArray.Length = 3 Then
-                If IsNumeric(streetArray(2)) Or streetArray(2).Contains("-") Then
-                    validator.SetCity(streetArray(0))
-                    validator.SetState(streetArray(1))
-                    validator.SetZip(streetArray(2))
+            If cityArray.Length = 3 Then
+                If IsNumeric(cityArray(2)) Or cityArray(2).Contains("-") Then
+                    validator.SetCity(cityArray(0))
+                    validator.SetState(cityArray(1))
+                    validator.SetZip(cityArray(2))
                 Else
                     validator.SetCity(city)
                 End If
-            ElseIf streetArray.Length = 4 Then
-                If IsNumeric(streetArray(3)) Or streetArray(3).Contains("-") Then
-                    validator.SetCity(streetArray(0) & " " & streetArray(1))
-                    validator.SetState(streetArray(2))
-                    validator.SetZip(streetArray(3))
+            ElseIf cityArray.Length = 4 Then
+                If IsNumeric(cityArray(3)) Or cityArray(3).Contains("-") Then
+                    validator.SetCity(cityArray(0) & " " & cityArray(1))
+                    validator.SetState(cityArray(2))
+                    validator.SetZip(cityArray(3))
                 Else
                     validator.SetCity(city)
                 End If
-            ElseIf streetArray.Length = 2 Then
-                validator.SetCity(streetArray(0))
-                validator.SetState(streetArray(1))
-            ElseIf streetArray.Length = 5 Then
-                If IsNumeric(streetArray(4)) Or streetArray(4).Contains("-") Then
-                    validator.SetCity(streetArray(0) & " " & streetArray(1) & " " & streetArray(2))
-                    validator.SetState(streetArray(3))
-                    validator.SetZip(streetArray(4))
+            ElseIf cityArray.Length = 2 Then
+                validator.SetCity(cityArray(0))
+                validator.SetState(cityArray(1))
+            ElseIf cityArray.Length = 5 Then
+                If IsNumeric(cityArray(4)) Or cityArray(4).Contains("-") Then
+                    validator.SetCity(cityArray(0) & " " & cityArray(1) & " " & cityArray(2))
+                    validator.SetState(cityArray(3))
+                    validator.SetZip(cityArray(4))
                 Else
                     validator.SetCity(city)
                 End If
