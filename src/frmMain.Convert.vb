@@ -18,11 +18,11 @@ Partial Public Class frmMain
     Public Sub Convert()
         'open connection to source
         Dim sSourceServerName As String = txtSrcServer.Text
-        Dim sSourceDatabaseUser As String = txtSrcData.Text
+        Dim sSourceDatabaseName As String = txtSrcData.Text
 
         'open connection to destination
         Dim destinationServerName As String = txtDestSql.Text
-        Dim destinationDatabaseUser As String = txtDestDatabase.Text
+        Dim destinationDatabaseName As String = txtDestDatabase.Text
 
         'log file folder
         Dim strLogFolder As String = txtLogFolder.Text
@@ -35,14 +35,14 @@ Partial Public Class frmMain
         ' "[server]".
         Dim destinationConnStr As String = Replace(Replace(
             "Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]",
-                destinationDatabaseUser), "[server]", destinationServerName)
+                destinationDatabaseName), "[server]", destinationServerName)
 
         ' The destination is opened first because the table checks below need it. If it fails, no
         ' log file is created and the form stays enabled.
         Dim destinationSqlConnection As SqlConnection = New SqlConnection(destinationConnStr)
         destinationSqlConnection.Open()
 
-        CreateConnectionString(destinationServerName, destinationDatabaseUser)
+        CreateConnectionString(destinationServerName, destinationDatabaseName)
         mWarning = False
         ConversionLogProvider.WarningCount = 0
 
@@ -58,7 +58,7 @@ Partial Public Class frmMain
         sourceConn.ConnectionString = "Driver={Microsoft Text-Treiber (*.txt; *.csv)};dbq=" & sSourceFiles
 
         Dim oleConn As OleDbConnection = New OleDbConnection
-        Dim sDBUser As String =
+        Dim sSourceConnStr As String =
           "Provider=SQLOLEDB.1;Persist Security Info=False;Integrated Security=SSPI;Initial " &
               "Catalog=[database];Data Source=[server];"
 
@@ -153,13 +153,13 @@ Partial Public Class frmMain
             ' sSourceFiles are read through ODBC.
             If radDb.Checked Then
                 dataSourceConn = oleConn
-                sDBUser = Replace(Replace(
+                sSourceConnStr = Replace(Replace(
                     "Provider=SQLOLEDB.1;Persist Security Info=False;Integrated Security=SSPI;Initial " &
-                    "Catalog=[database];Data Source=[server];", "[database]", sSourceDatabaseUser), "[server]",
+                    "Catalog=[database];Data Source=[server];", "[database]", sSourceDatabaseName), "[server]",
                                   sSourceServerName)
 
                 'set up database connections
-                oleConn.ConnectionString = sDBUser
+                oleConn.ConnectionString = sSourceConnStr
                 oleConn.Open()
             Else
                 dataSourceConn = sourceConn
@@ -281,8 +281,8 @@ Partial Public Class frmMain
 
             mWarning = CheckBoxCancel.Checked OrElse ConversionLogProvider.WarningCount > 0
 
-            Dim thumbStatus As Status = New Status(0)
-            thumbStatus.UpdateMessage("Conversion complete!", True)
+            Dim status As Status = New Status(0)
+            status.UpdateMessage("Conversion complete!", True)
         Finally
             ' Closing the writer also closes mLogFileFileStream, so no separate close of the file
             ' stream is needed.

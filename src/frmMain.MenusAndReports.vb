@@ -74,7 +74,6 @@ Partial Public Class frmMain
         Dim strServer As String = txtDestSql.Text
         Dim strDatabase As String = txtDestDatabase.Text
 
-        Dim cmd As New SqlClient.SqlCommand
         Dim sConnection As String
         Dim strLogFolder As String = txtLogFolder.Text
 
@@ -106,7 +105,6 @@ Partial Public Class frmMain
         Dim strServer As String = txtDestSql.Text
         Dim strDatabase As String = txtDestDatabase.Text
 
-        Dim cmd As New SqlClient.SqlCommand
         Dim sConnection As String
         Dim strLogFolder As String = txtLogFolder.Text
 
@@ -133,7 +131,6 @@ Partial Public Class frmMain
         Dim strServer As String = txtDestSql.Text
         Dim strDatabase As String = txtDestDatabase.Text
 
-        Dim cmd As New SqlClient.SqlCommand
         Dim sConnection As String
         Dim strLogFolder As String = txtLogFolder.Text
 
@@ -160,7 +157,6 @@ Partial Public Class frmMain
         Dim strServer As String = txtDestSql.Text
         Dim strDatabase As String = txtDestDatabase.Text
 
-        Dim cmd As New SqlClient.SqlCommand
         Dim sConnection As String
         Dim strLogFolder As String = txtLogFolder.Text
 
@@ -191,7 +187,6 @@ Partial Public Class frmMain
         Dim strServer As String = txtDestSql.Text
         Dim strDatabase As String = txtDestDatabase.Text
 
-        Dim cmd As New SqlClient.SqlCommand
         Dim sConnection As String
 
         sConnection = "Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;"

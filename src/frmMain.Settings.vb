@@ -146,25 +146,25 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Adds a blank entry and then RECORDER, MARRIAGE, MARRIAGE APPLICATIONS, BIRTH and DEATH in
-    ''' that order; every test is on a non-empty literal, so all five are always added.
+    ''' that order; every test is on a non-empty constant, so all five are always added.
     ''' </summary>
     Public Sub LoadImageDepartmentList()
 
         cboDeptImageList.Items.Add("")
-        If (Not String.IsNullOrEmpty("RECORDER")) Then
-            cboDeptImageList.Items.Add("RECORDER")
+        If (Not String.IsNullOrEmpty(LAND_DEPT_NAME)) Then
+            cboDeptImageList.Items.Add(LAND_DEPT_NAME)
         End If
-        If (Not String.IsNullOrEmpty("MARRIAGE")) Then
-            cboDeptImageList.Items.Add("MARRIAGE")
+        If (Not String.IsNullOrEmpty(MARRIAGE_DEPT_NAME)) Then
+            cboDeptImageList.Items.Add(MARRIAGE_DEPT_NAME)
         End If
-        If (Not String.IsNullOrEmpty("MARRIAGE APPLICATIONS")) Then
-            cboDeptImageList.Items.Add("MARRIAGE APPLICATIONS")
+        If (Not String.IsNullOrEmpty(MARRIAGE_APP_DEPT_NAME)) Then
+            cboDeptImageList.Items.Add(MARRIAGE_APP_DEPT_NAME)
         End If
-        If (Not String.IsNullOrEmpty("BIRTH")) Then
-            cboDeptImageList.Items.Add("BIRTH")
+        If (Not String.IsNullOrEmpty(BIRTH_DEPT_NAME)) Then
+            cboDeptImageList.Items.Add(BIRTH_DEPT_NAME)
         End If
-        If (Not String.IsNullOrEmpty("DEATH")) Then
-            cboDeptImageList.Items.Add("DEATH")
+        If (Not String.IsNullOrEmpty(DEATH_DEPT_NAME)) Then
+            cboDeptImageList.Items.Add(DEATH_DEPT_NAME)
         End If
 
     End Sub
