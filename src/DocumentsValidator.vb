@@ -278,8 +278,7 @@ Public Class DocumentsValidator
         ' ValidateDocInstrument then carries.
         iInst = GlobalMethods.GetInstID(con, InstrumentName)
         If iInst = 0 Then
-            Dim fld As String = "InstName"
-            ConversionLogWriter.logErrorMessages(fld, GlobalMethods.EventType.Invalid_Entry.ToString.Replace("_", " "), "Unknown Instrument", "The given instrument name could not be found in the instrument table", InstrumentName, "Unknown (ID: 0)", logs, logTemplate)
+            ConversionLogWriter.logErrorMessages("InstName", GlobalMethods.EventType.Invalid_Entry.ToString.Replace("_", " "), "Unknown Instrument", "The given instrument name could not be found in the instrument table", InstrumentName, "Unknown (ID: 0)", logs, logTemplate)
         End If
     End Sub
     Public Sub setInstrumentCode(ByVal con As SqlConnection, InstrumentCode As String, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
@@ -288,8 +287,7 @@ Public Class DocumentsValidator
         ' stays in iInst.
         iInst = GlobalMethods.GetInstIDByCode(con, sInstCode)
         If iInst = 0 Then
-            Dim fld As String = "InstCode"
-            ConversionLogWriter.logErrorMessages(fld, GlobalMethods.EventType.Invalid_Entry.ToString.Replace("_", " "), "Unknown Instrument", "The given instrument code could not be found in the instrument table", InstrumentCode, "Unknown (ID: 0)", logs, logTemplate)
+            ConversionLogWriter.logErrorMessages("InstCode", GlobalMethods.EventType.Invalid_Entry.ToString.Replace("_", " "), "Unknown Instrument", "The given instrument code could not be found in the instrument table", InstrumentCode, "Unknown (ID: 0)", logs, logTemplate)
         End If
     End Sub
     Public Sub setBook(Book As String, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
@@ -329,11 +327,11 @@ Public Class DocumentsValidator
         Return doc
     End Function
     ''' <summary>
-    ''' Always returns an object, even when the instrument lookup gave 0. d is used as DocumentId
+    ''' Always returns an object, even when the instrument lookup gave 0. docID is used as DocumentId
     ''' exactly as given, with no check here.
     ''' </summary>
-    Public Function ValidateDocInstrument(d As Integer) As DocumentInstrument
-        Dim oDI As DocumentInstrument = New DocumentInstrument With {.DocumentId = d, .InstrumentId = iInst, .Book = sBook, .Page = sPage, .VolCert = sVolCert}
+    Public Function ValidateDocInstrument(docID As Integer) As DocumentInstrument
+        Dim oDI As DocumentInstrument = New DocumentInstrument With {.DocumentId = docID, .InstrumentId = iInst, .Book = sBook, .Page = sPage, .VolCert = sVolCert}
         Return oDI
     End Function
 End Class

@@ -32,13 +32,13 @@ Public Class InstrumentsValidator
 
     ''' <summary>
     ''' Names over 50 characters keep their first 50, and a Truncation entry holding the full
-    ''' original is added to l. For example, a 62-character name loses its last 12. DocNumber and
+    ''' original is added to logs. For example, a 62-character name loses its last 12. DocNumber and
     ''' DocID in the entry are left blank and zero.
     ''' </summary>
-    Public Sub setInstrumentName(Name As String, l As List(Of ConversionStorage.Domain.ConversionLog))
+    Public Sub setInstrumentName(Name As String, logs As List(Of ConversionStorage.Domain.ConversionLog))
         If Name.Length > 50 Then
             sName = Name.Substring(0, 50)
-            l.Add(New ConversionStorage.Domain.ConversionLog With {
+            logs.Add(New ConversionStorage.Domain.ConversionLog With {
             .DocNumber = "",
             .DocID = 0,
             .OriginalValue = Name,
@@ -54,20 +54,20 @@ Public Class InstrumentsValidator
         End If
     End Sub
     ''' <summary>
-    ''' Same rule with a 15-character limit. n is used only in the log comment, to name the
+    ''' Same rule with a 15-character limit. instrumentName is used only in the log comment, to name the
     ''' instrument whose code was cut.
     ''' </summary>
-    Public Sub setCode(Code As String, n As String, l As List(Of ConversionStorage.Domain.ConversionLog))
+    Public Sub setCode(Code As String, instrumentName As String, logs As List(Of ConversionStorage.Domain.ConversionLog))
         If Code.Length > 15 Then
             sCode = Code.Substring(0, 15)
-            l.Add(New ConversionStorage.Domain.ConversionLog With {
+            logs.Add(New ConversionStorage.Domain.ConversionLog With {
             .DocNumber = "",
             .DocID = 0,
             .OriginalValue = Code,
             .NewValue = sCode,
             .Exception = "",
             .InnerException = "",
-            .Comment = "Truncating instrument code for " & n,
+            .Comment = "Truncating instrument code for " & instrumentName,
             .ConversionSection = GlobalMethods.ConversionSections.Instruments.ToString,
             .Type = GlobalMethods.EventType.Truncation.ToString
             })

@@ -101,14 +101,14 @@ Public Class LegalsValidator
 
     Public Sub setRange(Range As String, ByRef logs As List(Of ConversionStorage.Domain.ConversionLog), logTemplate As ConversionStorage.Domain.ConversionLog)
         If Not String.IsNullOrEmpty(Range) Then
-            Dim section As String = "Legal Range"
+            Dim fieldName As String = "Legal Range"
             ' Only the first character is tested. If it is not numeric, the value is logged as
             ' "Invalid Range" (the underscore replaced by a space), and sRange keeps its previous
             ' value. Otherwise the 7-character limit applies.
             If Not IsNumeric(Range.Substring(0, 1)) Then
-                ConversionLogWriter.logErrorMessages(section, GlobalMethods.EventType.Invalid_Range.ToString.Replace("_", " "), "Range Must Start with a numeric value", section & " must begin with a numeric value", Range, "", logs, logTemplate)
+                ConversionLogWriter.logErrorMessages(fieldName, GlobalMethods.EventType.Invalid_Range.ToString.Replace("_", " "), "Range Must Start with a numeric value", fieldName & " must begin with a numeric value", Range, "", logs, logTemplate)
             Else
-                sRange = GlobalMethods.CheckStringForLengthError(Range, section, 7, logs, logTemplate)
+                sRange = GlobalMethods.CheckStringForLengthError(Range, fieldName, 7, logs, logTemplate)
             End If
         End If
     End Sub
@@ -136,13 +136,13 @@ Public Class LegalsValidator
 
     Public Sub setTwp(Township As String, ByRef logs As List(Of ConversionStorage.Domain.ConversionLog), logTemplate As ConversionStorage.Domain.ConversionLog)
         If Not String.IsNullOrEmpty(Township) Then
-            Dim section As String = "Legal Towhship"
+            Dim fieldName As String = "Legal Towhship"
             ' Same rule as setRange: a township whose first character is not numeric is logged as
             ' "Invalid Township" and not stored.
             If Not IsNumeric(Township.Substring(0, 1)) Then
-                ConversionLogWriter.logErrorMessages(section, GlobalMethods.EventType.Invalid_Township.ToString.Replace("_", " "), "Township Must Start with a numeric value", section & " must begin with a numeric value", Township, "", logs, logTemplate)
+                ConversionLogWriter.logErrorMessages(fieldName, GlobalMethods.EventType.Invalid_Township.ToString.Replace("_", " "), "Township Must Start with a numeric value", fieldName & " must begin with a numeric value", Township, "", logs, logTemplate)
             Else
-                sTowhship = GlobalMethods.CheckStringForLengthError(Township, section, 7, logs, logTemplate)
+                sTowhship = GlobalMethods.CheckStringForLengthError(Township, fieldName, 7, logs, logTemplate)
             End If
         End If
     End Sub

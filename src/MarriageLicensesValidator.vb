@@ -80,7 +80,7 @@ Public Class MarriageLicensesValidator
     Private iMarrigeType As Integer = 0
     Private sMarrigeType As String = String.Empty
     Private bAreApplicantsRelated As Boolean = False
-    Private iHadCounceling As Boolean = False
+    Private bHadCounseling As Boolean = False
     Private bFiveDayWaiver As Boolean = False
     Private bThreeDayWaiver As Boolean = False
     Private bIsResident As Boolean = False
@@ -255,11 +255,11 @@ Public Class MarriageLicensesValidator
     ''' Return and issue dates are stricter than application and recorded dates. A bad value throws
     ''' here instead of being logged.
     ''' </summary>
-    Public Sub setReturnedDate(ByVal sReturnDate As Date?, ByRef logs As List(Of Domain.ConversionLog), logTemplate As Domain.ConversionLog)
+    Public Sub setReturnedDate(ByVal inputReturnDate As Date?, ByRef logs As List(Of Domain.ConversionLog), logTemplate As Domain.ConversionLog)
 
-        If Not IsNothing(sReturnDate) Then
-            If IsDate(sReturnDate) AndAlso sReturnDate >= DateValue("1/1/1753") Then
-                dtReturnedDate = sReturnDate
+        If Not IsNothing(inputReturnDate) Then
+            If IsDate(inputReturnDate) AndAlso inputReturnDate >= DateValue("1/1/1753") Then
+                dtReturnedDate = inputReturnDate
             Else
                 Throw New ArgumentOutOfRangeException("ReturnDate", "Invalid Return date")
             End If
@@ -313,7 +313,7 @@ Public Class MarriageLicensesValidator
 
     Public Sub setHadCounseling(ByVal boolValue As Boolean)
 
-        iHadCounceling = boolValue
+        bHadCounseling = boolValue
 
     End Sub
 
@@ -341,18 +341,18 @@ Public Class MarriageLicensesValidator
     ''' This takes a non-nullable Date, so an unset Date (1/1/0001) arrives as a value. It falls
     ''' below the floor and is logged rather than stored.
     ''' </summary>
-    Public Sub setRecordedDate(ByVal sRecDate As Date, ByRef logsList As List(Of Domain.ConversionLog), logTemplate As Domain.ConversionLog)
+    Public Sub setRecordedDate(ByVal inputRecordedDate As Date, ByRef logsList As List(Of Domain.ConversionLog), logTemplate As Domain.ConversionLog)
 
-        If Not IsNothing(sRecDate) Then
-            If IsDate(sRecDate) AndAlso sRecDate >= DateValue("1/1/1753") Then
-                dtRecordedDate = sRecDate
+        If Not IsNothing(inputRecordedDate) Then
+            If IsDate(inputRecordedDate) AndAlso inputRecordedDate >= DateValue("1/1/1753") Then
+                dtRecordedDate = inputRecordedDate
             Else
                 ConversionLogWriter.logErrorMessages(
                    sColumn:="RecordedDate",
                    sEventType:=GlobalMethods.EventType.Invalid_Date.ToString().Replace("_", " "),
                    sEventDescription:="Invalid RecordedDate",
                    sEventResolution:="RecordedDate is an invalid format or prior to 1/1/1753, document date will not be set",
-                   sEventDetails:=sRecDate.ToString,
+                   sEventDetails:=inputRecordedDate.ToString,
                    realData:="",
                    logs:=logsList, logTemplate:=logTemplate)
             End If
@@ -483,7 +483,7 @@ Public Class MarriageLicensesValidator
                 .ResidenceCity = sResidenceCity,
                 .ResidenceState = iResidenceState,
                 .ResidenceZip = sResidenceZip,
-                .HadCounciling = iHadCounceling,
+                .HadCounciling = bHadCounseling,
                 .IssueDate = dtIssueDate,
                 .MarriageLocation = sMarriageLocation,
                 .RecordedDate = dtRecordedDate,

@@ -366,23 +366,23 @@ Public Class MarriagePartiesValidator
         End If
     End Sub
 
-    Public Sub setGender(num As Integer, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
+    Public Sub setGender(iGender As Integer, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
         ' Any value, including 0, is stored. Gender, classification and proofAge start at 0, so
         ' Validate's .Value calls on them never throw.
-        If Not IsNothing(num) Then
-            gender = num
+        If Not IsNothing(iGender) Then
+            gender = iGender
         End If
     End Sub
 
-    Public Sub setClassification(num As Integer, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
-        If Not IsNothing(num) Then
-            classification = num
+    Public Sub setClassification(iClassification As Integer, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
+        If Not IsNothing(iClassification) Then
+            classification = iClassification
         End If
     End Sub
 
-    Public Sub setProofAge(num As Integer, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
-        If Not IsNothing(num) Then
-            proofAge = num
+    Public Sub setProofAge(iProofAge As Integer, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
+        If Not IsNothing(iProofAge) Then
+            proofAge = iProofAge
         End If
     End Sub
 
