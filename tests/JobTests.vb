@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
-''' One test per job of /work/shared/jobs.md, driving the window as a user does. Each test opens a
+''' One test per task the window offers, driving it as a user does. Each test opens a
 ''' new window on a destination of its own; the legacy source is stubs/SqlServer/Legacy.sql.
 ''' </summary>
 Public Class JobTests
@@ -22,7 +22,7 @@ Public Class JobTests
         INSERT INTO MarriageLicenses (LicenseNumber, DocID, RecordedDocID) VALUES ('ML1', 0, 0)"
 
     <Fact>
-    Public Sub J01_StartFillsTitleVersionAndLists()
+    Public Sub StartFillsTitleVersionAndLists()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J01"))
                  Assert.Equal("Test Data and Image Conversion", main.Text)
@@ -34,7 +34,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J02_SavedSettingsComeBackAfterRestart()
+    Public Sub SavedSettingsComeBackAfterRestart()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J02"))
                  Dim boxes = Function(form As frmMain) {form.txtSrcServer, form.txtSrcData, form.txtDestSql, form.txtDestDatabase, form.txtLogFolder, form.txtSrcImages,
@@ -56,7 +56,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J03_BrowseFillsBoxesAndCancelLeavesThem()
+    Public Sub BrowseFillsBoxesAndCancelLeavesThem()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J03"))
                  Dim folder = NewFolder("J03-picked")
@@ -83,7 +83,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J04_CheckSourceTellsWhetherTheCatalogOpens()
+    Public Sub CheckSourceTellsWhetherTheCatalogOpens()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J04"))
                  Assert.Equal({"Successfully connected to database"}, Answering(AddressOf main.CheckSourceToolStripMenuItem1.PerformClick))
@@ -93,7 +93,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J05_CheckDestinationTellsWhetherTheCatalogOpens()
+    Public Sub CheckDestinationTellsWhetherTheCatalogOpens()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J05"))
                  Assert.Equal({"Successfully connected to database"}, Answering(AddressOf main.CheckDestinationToolStripMenuItem1.PerformClick))
@@ -103,7 +103,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J06_ViewConversionLogListsTheRows()
+    Public Sub ViewConversionLogListsTheRows()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J06", "CREATE TABLE ConversionLog ([LogId] int IDENTITY(1,1) NOT NULL PRIMARY KEY, [Comment] varchar(255));
                                                             INSERT INTO ConversionLog (Comment) VALUES ('first'); INSERT INTO ConversionLog (Comment) VALUES ('second')"))
@@ -115,7 +115,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J07_SetTestValuesSetsTheMappingRadDbChooses()
+    Public Sub SetTestValuesSetsTheMappingRadDbChooses()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J07"))
                  ' The field mapping is module state that every other test needs at its defaults again.
@@ -135,7 +135,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J08_ConvertPreparesLogsDisablesTheFormAndCancels()
+    Public Sub ConvertPreparesLogsDisablesTheFormAndCancels()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J08"))
                  Dim enabledDuringRun As New List(Of Boolean)
@@ -160,7 +160,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J09_ConvertInstruments()
+    Public Sub ConvertInstruments()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J09"))
                  Assert.Equal({"Done, but there were warnings"}, ConvertWith(main, main.chkInst))
@@ -171,7 +171,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J10_ConvertSubdivisions()
+    Public Sub ConvertSubdivisions()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J10"))
                  ConvertWith(main, main.chkSubdiv)
@@ -180,7 +180,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J11_ConvertCustomers()
+    Public Sub ConvertCustomers()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J11"))
                  ConvertWith(main, main.chkCust)
@@ -190,7 +190,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J12_ConvertDocumentsCreatesDocumentsKeysEventsAndFees()
+    Public Sub ConvertDocumentsCreatesDocumentsKeysEventsAndFees()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J12"))
                  ConvertWith(main, main.chkInst, main.chkDocs)
@@ -205,7 +205,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J13_ConvertDocumentsUpdatesInPlace()
+    Public Sub ConvertDocumentsUpdatesInPlace()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J13"))
                  ConvertWith(main, main.chkInst, main.chkDocs)
@@ -221,7 +221,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J14_ConvertPartiesInOrder()
+    Public Sub ConvertPartiesInOrder()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J14"))
                  ConvertWith(main, main.chkInst, main.chkDocs, main.chkNames)
@@ -231,7 +231,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J15_ConvertSubDivLegalsOneRowALot()
+    Public Sub ConvertSubDivLegalsOneRowALot()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J15"))
                  ConvertWith(main, main.chkInst, main.chkSubdiv, main.chkDocs, main.chkSubDivLegal)
@@ -241,7 +241,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J16_ConvertTownshipLegalsOnlyRowsWithAValue()
+    Public Sub ConvertTownshipLegalsOnlyRowsWithAValue()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J16"), NewCatalog("J16-legacy", "stubs/SqlServer/Legacy.sql", "INSERT INTO [TOWNBROW] VALUES (2020004, 'T9', '', '', '', '', '', '', '', '', '')"))
                  ConvertWith(main, main.chkInst, main.chkDocs, main.chkTownshipLegal)
@@ -251,7 +251,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J17_ConvertLegalRemarksAsNotesOnlyLegals()
+    Public Sub ConvertLegalRemarksAsNotesOnlyLegals()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J17"))
                  ConvertWith(main, main.chkInst, main.chkDocs, main.chkLegalRemarks)
@@ -260,7 +260,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J18_ConvertPropertyLegalsReplacesNotes()
+    Public Sub ConvertPropertyLegalsReplacesNotes()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J18"))
                  ConvertWith(main, main.chkInst, main.chkDocs, main.chkPropLegal)
@@ -269,7 +269,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J19_ConvertRelatedDocsLinksConvertedNumbers()
+    Public Sub ConvertRelatedDocsLinksConvertedNumbers()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J19"))
                  ConvertWith(main, main.chkInst, main.chkDocs, main.chkRelated)
@@ -278,7 +278,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J20_ConvertImagesSplitsPagesAndHonoursTheFileOption()
+    Public Sub ConvertImagesSplitsPagesAndHonoursTheFileOption()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J20"))
                  ConvertWith(main, main.chkInst, main.chkDocs)
@@ -311,7 +311,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J21_FixImagesFillsDocumentsWithoutImages()
+    Public Sub FixImagesFillsDocumentsWithoutImages()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J21"))
                  ConvertWith(main, main.chkInst, main.chkDocs)
@@ -325,7 +325,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J22_BalancingReportFindsTheGaps()
+    Public Sub BalancingReportFindsTheGaps()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J22", ReportData))
                  ConvertWith(main)
@@ -336,7 +336,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J23_DocCountReport()
+    Public Sub DocCountReport()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J23", ReportData))
                  main.DocCountReportToolStripMenuItem.PerformClick()
@@ -346,7 +346,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J24_MarriageLicenseReport()
+    Public Sub MarriageLicenseReport()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J24", ReportData))
                  main.MarriageLicenseReportToolStripMenuItem.PerformClick()
@@ -356,7 +356,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J25_TitlesReport()
+    Public Sub TitlesReport()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J25", ReportData))
                  main.TitlesReportToolStripMenuItem.PerformClick()
@@ -367,7 +367,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J26_FindDocsWithoutImagesLogsThem()
+    Public Sub FindDocsWithoutImagesLogsThem()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J26", ReportData))
                  ConvertWith(main)
@@ -378,7 +378,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J27_LeavingTheDateBoxFormatsTheDate()
+    Public Sub LeavingTheDateBoxFormatsTheDate()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J27"))
                  main.txtDate.Text = "12182026"
@@ -389,7 +389,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J28_ExitClosesTheWindow()
+    Public Sub ExitClosesTheWindow()
         OnUi(Sub()
                  Dim main = OpenMain(NewDestination("J28"))
                  main.ExitToolStripMenuItem1.PerformClick()
