@@ -327,8 +327,8 @@ Public Class DocumentsValidator
         Return doc
     End Function
     ''' <summary>
-    ''' Always returns an object, even when the instrument lookup gave 0. docID is used as DocumentId
-    ''' exactly as given, with no check here.
+    ''' Always returns an object, even when the instrument lookup gave 0. docID is used as
+    ''' DocumentId exactly as given, with no check here.
     ''' </summary>
     Public Function ValidateDocInstrument(docID As Integer) As DocumentInstrument
         Dim oDI As DocumentInstrument = New DocumentInstrument With {.DocumentId = docID, .InstrumentId = iInst, .Book = sBook, .Page = sPage, .VolCert = sVolCert}

@@ -54,8 +54,8 @@ Public Class InstrumentsValidator
         End If
     End Sub
     ''' <summary>
-    ''' Same rule with a 15-character limit. instrumentName is used only in the log comment, to name the
-    ''' instrument whose code was cut.
+    ''' Same rule with a 15-character limit. instrumentName is used only in the log comment, to
+    ''' name the instrument whose code was cut.
     ''' </summary>
     Public Sub setCode(Code As String, instrumentName As String, logs As List(Of ConversionStorage.Domain.ConversionLog))
         If Code.Length > 15 Then

@@ -64,8 +64,8 @@ Partial Module modMain
             'Retrieve instrument code
             Dim documentCodeDecimal As Decimal = GlobalMethods.GetDataFieldAsDecimal(dataReader, docInstCodeField, logsList, validatorLog)
             sInstrumentCode = ""
-            ' A code that has no entry leaves sInstrumentCode Nothing, the same as a code mapped to an
-            ' empty or null value.
+            ' A code that has no entry leaves sInstrumentCode Nothing, the same as a code mapped to
+            ' an empty or null value.
             instMap.TryGetValue(documentCodeDecimal, sInstrumentCode)
 
 
@@ -373,8 +373,8 @@ Partial Module modMain
 
 
         Catch ex As Exception
-            ' Any exception ends this record only. It is logged with the instrument name and code as far
-            ' as they were set.
+            ' Any exception ends this record only. It is logged with the instrument name and code
+            ' as far as they were set.
             GlobalMethods.WriteConversionLog(0, validatorLog.DocNumber, sInstrumentName, sInstrumentCode, ex.Message, If(ex.InnerException IsNot Nothing, ex.InnerException.ToString, String.Empty), "Exception occurred creating document record", GlobalMethods.ConversionSections.Documents.ToString, GlobalMethods.EventType.Exception.ToString)
         End Try
         ' Logs still pending after an exception are stored with this record, not the next one.
